@@ -209,7 +209,7 @@ Public Class Licensing
             End Get
         End Property
 
-        Public ReadOnly Property VType() As Quarelor.Licensing.VTYPEENUM
+        Public ReadOnly Property VType() As Global.Quarelor.Licensing.VTYPEENUM
             Get
                 Return m_vType
             End Get

@@ -43,6 +43,8 @@ Public Class QuarelorEventsEventArgs
 End Class
 
 
+Public Delegate Sub QuarelorEventsEventHandler(ByVal sender As Object, ByVal e As QuarelorEventsEventArgs)
+
 Public Class QuarelorEvents
 
   Public Event QuarelorEvent As QuarelorEventsEventHandler

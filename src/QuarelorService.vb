@@ -230,18 +230,18 @@ Public Class QuarelorService
                     '/Create and send the email
                     Dim _wavFile As ImapMailbox.ImapAttachment = tim.GetWaveFile()
                     '/Write out the file to disk for the MP3.exe to run.
-                    Dim _wavPath As String = AppDomain.CurrentDomain.BaseDirectory & Path.GetFileName(Replace(_wavFile.name, """", ""))
+                    Dim _wavPath As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, Path.GetFileName(Replace(_wavFile.name, """", "")))
 
                     ' The temp name depends on the user's extension, so users with different
                     ' extensions do not share a temp file.
-                    Dim tempWavePath As String = AppDomain.CurrentDomain.BaseDirectory & su.VMExtension & "tmp.wav"
+                    Dim tempWavePath As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, su.VMExtension & "tmp.wav")
                     Dim bw As New BinaryWriter(New FileStream(tempWavePath, FileMode.Create))
                     bw.Write(_wavFile.data)
 
                     bw.Close()
 
                     Dim mp3exe As New Process
-                    mp3exe.StartInfo.FileName = AppDomain.CurrentDomain.BaseDirectory & "nx.mpk"
+                    mp3exe.StartInfo.FileName = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "nx.mpk")
                     mp3exe.StartInfo.UseShellExecute = False
                     mp3exe.StartInfo.Arguments = "-v 5 """ & tempWavePath & """ -g """ & _wavPath & """"
                     mp3exe.StartInfo.CreateNoWindow = True
@@ -439,7 +439,7 @@ Public Class QuarelorService
                 su.ExtendedErrorInformation = String.Empty
 
             Catch ex As ImapMailbox.ImapException
-                Select Case ex.Err
+                Select Case ex.ErrorCode
                     ' Bad credentials stop syncing until the profile changes. Notify makes the
                     ' next pass send the update email.
                     Case ImapMailbox.IMAPERROR.IMAP_ERROR_BADCREDENTIALS

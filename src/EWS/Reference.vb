@@ -725,4 +725,1848 @@ Namespace EWS
             End Get
         End Property
     End Class
+    
+    ''' <summary>
+    ''' SOAP 1.1 client of Exchange Web Services: document/literal, each body and response in the
+    ''' messages namespace.
+    ''' </summary>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.3053"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code"),  _
+     System.Web.Services.WebServiceBindingAttribute(Name:="ExchangeServiceBinding", [Namespace]:="http://schemas.microsoft.com/exchange/services/2006/messages"),  _
+     System.Xml.Serialization.XmlIncludeAttribute(GetType(BaseRequestType)),  _
+     System.Xml.Serialization.XmlIncludeAttribute(GetType(BaseResponseMessageType))>  _
+    Partial Public Class ExchangeServiceBinding
+        Inherits System.Web.Services.Protocols.SoapHttpClientProtocol
+        
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://schemas.microsoft.com/exchange/services/2006/messages/FindItem", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Bare)>  _
+        Public Function FindItem(<System.Xml.Serialization.XmlElementAttribute("FindItem", [Namespace]:="http://schemas.microsoft.com/exchange/services/2006/messages")> ByVal FindItem1 As FindItemType) As <System.Xml.Serialization.XmlElementAttribute("FindItemResponse", [Namespace]:="http://schemas.microsoft.com/exchange/services/2006/messages")> FindItemResponseType
+            Dim results() As Object = Me.Invoke("FindItem", New Object() {FindItem1})
+            Return CType(results(0),FindItemResponseType)
+        End Function
+        
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://schemas.microsoft.com/exchange/services/2006/messages/ResolveNames", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Bare)>  _
+        Public Function ResolveNames(<System.Xml.Serialization.XmlElementAttribute("ResolveNames", [Namespace]:="http://schemas.microsoft.com/exchange/services/2006/messages")> ByVal ResolveNames1 As ResolveNamesType) As <System.Xml.Serialization.XmlElementAttribute("ResolveNamesResponse", [Namespace]:="http://schemas.microsoft.com/exchange/services/2006/messages")> ResolveNamesResponseType
+            Dim results() As Object = Me.Invoke("ResolveNames", New Object() {ResolveNames1})
+            Return CType(results(0),ResolveNamesResponseType)
+        End Function
+        
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://schemas.microsoft.com/exchange/services/2006/messages/CreateItem", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Bare)>  _
+        Public Function CreateItem(<System.Xml.Serialization.XmlElementAttribute("CreateItem", [Namespace]:="http://schemas.microsoft.com/exchange/services/2006/messages")> ByVal CreateItem1 As CreateItemType) As <System.Xml.Serialization.XmlElementAttribute("CreateItemResponse", [Namespace]:="http://schemas.microsoft.com/exchange/services/2006/messages")> CreateItemResponseType
+            Dim results() As Object = Me.Invoke("CreateItem", New Object() {CreateItem1})
+            Return CType(results(0),CreateItemResponseType)
+        End Function
+        
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://schemas.microsoft.com/exchange/services/2006/messages/DeleteItem", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Bare)>  _
+        Public Function DeleteItem(<System.Xml.Serialization.XmlElementAttribute("DeleteItem", [Namespace]:="http://schemas.microsoft.com/exchange/services/2006/messages")> ByVal DeleteItem1 As DeleteItemType) As <System.Xml.Serialization.XmlElementAttribute("DeleteItemResponse", [Namespace]:="http://schemas.microsoft.com/exchange/services/2006/messages")> DeleteItemResponseType
+            Dim results() As Object = Me.Invoke("DeleteItem", New Object() {DeleteItem1})
+            Return CType(results(0),DeleteItemResponseType)
+        End Function
+        
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://schemas.microsoft.com/exchange/services/2006/messages/UpdateItem", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Bare)>  _
+        Public Function UpdateItem(<System.Xml.Serialization.XmlElementAttribute("UpdateItem", [Namespace]:="http://schemas.microsoft.com/exchange/services/2006/messages")> ByVal UpdateItem1 As UpdateItemType) As <System.Xml.Serialization.XmlElementAttribute("UpdateItemResponse", [Namespace]:="http://schemas.microsoft.com/exchange/services/2006/messages")> UpdateItemResponseType
+            Dim results() As Object = Me.Invoke("UpdateItem", New Object() {UpdateItem1})
+            Return CType(results(0),UpdateItemResponseType)
+        End Function
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlIncludeAttribute(GetType(ResolveNamesType)),  _
+     System.Xml.Serialization.XmlIncludeAttribute(GetType(FindItemType)),  _
+     System.Xml.Serialization.XmlIncludeAttribute(GetType(DeleteItemType)),  _
+     System.Xml.Serialization.XmlIncludeAttribute(GetType(CreateItemType)),  _
+     System.Xml.Serialization.XmlIncludeAttribute(GetType(UpdateItemType)),  _
+     System.Xml.Serialization.XmlIncludeAttribute(GetType(FindFolderType)),  _
+     System.Xml.Serialization.XmlIncludeAttribute(GetType(UpdateFolderType)),  _
+     System.Xml.Serialization.XmlIncludeAttribute(GetType(BaseMoveCopyFolderType)),  _
+     System.Xml.Serialization.XmlIncludeAttribute(GetType(CopyFolderType)),  _
+     System.Xml.Serialization.XmlIncludeAttribute(GetType(MoveFolderType)),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/messages"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public MustInherit Class BaseRequestType
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/messages"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class FindItemType
+        Inherits BaseRequestType
+        
+        Private itemShapeField As ItemResponseShapeType
+        
+        Private itemField As BasePagingType
+        
+        Private restrictionField As RestrictionType
+        
+        Private parentFolderIdsField As BaseFolderIdType()
+        
+        Private traversalField As ItemQueryTraversalType
+        
+        Public Property ItemShape() As ItemResponseShapeType
+            Get
+                Return itemShapeField
+            End Get
+            Set
+                itemShapeField = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlElementAttribute("IndexedPageItemView", GetType(IndexedPageViewType)),  _
+         System.Xml.Serialization.XmlElementAttribute("FractionalPageItemView", GetType(FractionalPageViewType))>  _
+        Public Property Item() As BasePagingType
+            Get
+                Return itemField
+            End Get
+            Set
+                itemField = value
+            End Set
+        End Property
+        
+        Public Property Restriction() As RestrictionType
+            Get
+                Return restrictionField
+            End Get
+            Set
+                restrictionField = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlArrayItemAttribute("FolderId", GetType(FolderIdType), [Namespace]:="http://schemas.microsoft.com/exchange/services/2006/types", IsNullable:=false),  _
+         System.Xml.Serialization.XmlArrayItemAttribute("DistinguishedFolderId", GetType(DistinguishedFolderIdType), [Namespace]:="http://schemas.microsoft.com/exchange/services/2006/types", IsNullable:=false)>  _
+        Public Property ParentFolderIds() As BaseFolderIdType()
+            Get
+                Return parentFolderIdsField
+            End Get
+            Set
+                parentFolderIdsField = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlAttributeAttribute()>  _
+        Public Property Traversal() As ItemQueryTraversalType
+            Get
+                Return traversalField
+            End Get
+            Set
+                traversalField = value
+            End Set
+        End Property
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/messages"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class ResolveNamesType
+        Inherits BaseRequestType
+        
+        Private unresolvedEntryField As String
+        
+        Private returnFullContactDataField As Boolean
+        
+        Public Property UnresolvedEntry() As String
+            Get
+                Return unresolvedEntryField
+            End Get
+            Set
+                unresolvedEntryField = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlAttributeAttribute()>  _
+        Public Property ReturnFullContactData() As Boolean
+            Get
+                Return returnFullContactDataField
+            End Get
+            Set
+                returnFullContactDataField = value
+            End Set
+        End Property
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/messages"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class DeleteItemType
+        Inherits BaseRequestType
+        
+        Private itemIdsField As BaseItemIdType()
+        
+        Private deleteTypeField As DisposalType
+        
+        <System.Xml.Serialization.XmlArrayItemAttribute("ItemId", GetType(ItemIdType), [Namespace]:="http://schemas.microsoft.com/exchange/services/2006/types", IsNullable:=false)>  _
+        Public Property ItemIds() As BaseItemIdType()
+            Get
+                Return itemIdsField
+            End Get
+            Set
+                itemIdsField = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlAttributeAttribute()>  _
+        Public Property DeleteType() As DisposalType
+            Get
+                Return deleteTypeField
+            End Get
+            Set
+                deleteTypeField = value
+            End Set
+        End Property
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlIncludeAttribute(GetType(FindItemResponseType)),  _
+     System.Xml.Serialization.XmlIncludeAttribute(GetType(CreateItemResponseType)),  _
+     System.Xml.Serialization.XmlIncludeAttribute(GetType(UpdateItemResponseType)),  _
+     System.Xml.Serialization.XmlIncludeAttribute(GetType(DeleteItemResponseType)),  _
+     System.Xml.Serialization.XmlIncludeAttribute(GetType(ResolveNamesResponseType)),  _
+     System.Xml.Serialization.XmlIncludeAttribute(GetType(ExpandDLResponseType)),  _
+     System.Xml.Serialization.XmlIncludeAttribute(GetType(DeleteFolderResponseType)),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/messages"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class BaseResponseMessageType
+        
+        Private responseMessagesField As ArrayOfResponseMessagesType
+        
+        Public Property ResponseMessages() As ArrayOfResponseMessagesType
+            Get
+                Return responseMessagesField
+            End Get
+            Set
+                responseMessagesField = value
+            End Set
+        End Property
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/messages"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class FindItemResponseType
+        Inherits BaseResponseMessageType
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/messages"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class CreateItemResponseType
+        Inherits BaseResponseMessageType
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/messages"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class UpdateItemResponseType
+        Inherits BaseResponseMessageType
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/messages"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class DeleteItemResponseType
+        Inherits BaseResponseMessageType
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/messages"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class ResolveNamesResponseType
+        Inherits BaseResponseMessageType
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/messages"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class ExpandDLResponseType
+        Inherits BaseResponseMessageType
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/messages"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class DeleteFolderResponseType
+        Inherits BaseResponseMessageType
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/messages"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class ArrayOfResponseMessagesType
+        
+        Private itemsField As ResponseMessageType()
+        
+        <System.Xml.Serialization.XmlElementAttribute("FindItemResponseMessage", GetType(FindItemResponseMessageType)),  _
+         System.Xml.Serialization.XmlElementAttribute("CreateItemResponseMessage", GetType(ItemInfoResponseMessageType)),  _
+         System.Xml.Serialization.XmlElementAttribute("UpdateItemResponseMessage", GetType(ItemInfoResponseMessageType)),  _
+         System.Xml.Serialization.XmlElementAttribute("DeleteItemResponseMessage", GetType(ResponseMessageType)),  _
+         System.Xml.Serialization.XmlElementAttribute("ResolveNamesResponseMessage", GetType(ResolveNamesResponseMessageType))>  _
+        Public Property Items() As ResponseMessageType()
+            Get
+                Return itemsField
+            End Get
+            Set
+                itemsField = value
+            End Set
+        End Property
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlIncludeAttribute(GetType(FindItemResponseMessageType)),  _
+     System.Xml.Serialization.XmlIncludeAttribute(GetType(ItemInfoResponseMessageType)),  _
+     System.Xml.Serialization.XmlIncludeAttribute(GetType(ResolveNamesResponseMessageType)),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/messages"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class ResponseMessageType
+        
+        Private messageTextField As String
+        
+        Private responseCodeField As ResponseCodeType
+        
+        Private responseCodeFieldSpecified As Boolean
+        
+        Private responseClassField As ResponseClassType
+        
+        Public Property MessageText() As String
+            Get
+                Return messageTextField
+            End Get
+            Set
+                messageTextField = value
+            End Set
+        End Property
+        
+        Public Property ResponseCode() As ResponseCodeType
+            Get
+                Return responseCodeField
+            End Get
+            Set
+                responseCodeField = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlIgnoreAttribute()>  _
+        Public Property ResponseCodeSpecified() As Boolean
+            Get
+                Return responseCodeFieldSpecified
+            End Get
+            Set
+                responseCodeFieldSpecified = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlAttributeAttribute()>  _
+        Public Property ResponseClass() As ResponseClassType
+            Get
+                Return responseClassField
+            End Get
+            Set
+                responseClassField = value
+            End Set
+        End Property
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/messages"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class FindItemResponseMessageType
+        Inherits ResponseMessageType
+        
+        Private rootFolderField As FindItemParentType
+        
+        Public Property RootFolder() As FindItemParentType
+            Get
+                Return rootFolderField
+            End Get
+            Set
+                rootFolderField = value
+            End Set
+        End Property
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/messages"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class ItemInfoResponseMessageType
+        Inherits ResponseMessageType
+        
+        Private itemsField As ArrayOfRealItemsType
+        
+        Public Property Items() As ArrayOfRealItemsType
+            Get
+                Return itemsField
+            End Get
+            Set
+                itemsField = value
+            End Set
+        End Property
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/messages"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class ResolveNamesResponseMessageType
+        Inherits ResponseMessageType
+        
+        Private resolutionSetField As ArrayOfResolutionType
+        
+        Public Property ResolutionSet() As ArrayOfResolutionType
+            Get
+                Return resolutionSetField
+            End Get
+            Set
+                resolutionSetField = value
+            End Set
+        End Property
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/types"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class FindItemParentType
+        
+        Private itemField As Object
+        
+        Private indexedPagingOffsetField As Integer
+        
+        Private indexedPagingOffsetFieldSpecified As Boolean
+        
+        Private totalItemsInViewField As Integer
+        
+        Private totalItemsInViewFieldSpecified As Boolean
+        
+        Private includesLastItemInRangeField As Boolean
+        
+        Private includesLastItemInRangeFieldSpecified As Boolean
+        
+        <System.Xml.Serialization.XmlElementAttribute("Items", GetType(ArrayOfRealItemsType), [Namespace]:="http://schemas.microsoft.com/exchange/services/2006/types")>  _
+        Public Property Item() As Object
+            Get
+                Return itemField
+            End Get
+            Set
+                itemField = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlAttributeAttribute()>  _
+        Public Property IndexedPagingOffset() As Integer
+            Get
+                Return indexedPagingOffsetField
+            End Get
+            Set
+                indexedPagingOffsetField = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlIgnoreAttribute()>  _
+        Public Property IndexedPagingOffsetSpecified() As Boolean
+            Get
+                Return indexedPagingOffsetFieldSpecified
+            End Get
+            Set
+                indexedPagingOffsetFieldSpecified = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlAttributeAttribute()>  _
+        Public Property TotalItemsInView() As Integer
+            Get
+                Return totalItemsInViewField
+            End Get
+            Set
+                totalItemsInViewField = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlIgnoreAttribute()>  _
+        Public Property TotalItemsInViewSpecified() As Boolean
+            Get
+                Return totalItemsInViewFieldSpecified
+            End Get
+            Set
+                totalItemsInViewFieldSpecified = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlAttributeAttribute()>  _
+        Public Property IncludesLastItemInRange() As Boolean
+            Get
+                Return includesLastItemInRangeField
+            End Get
+            Set
+                includesLastItemInRangeField = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlIgnoreAttribute()>  _
+        Public Property IncludesLastItemInRangeSpecified() As Boolean
+            Get
+                Return includesLastItemInRangeFieldSpecified
+            End Get
+            Set
+                includesLastItemInRangeFieldSpecified = value
+            End Set
+        End Property
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/types"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class ArrayOfRealItemsType
+        
+        Private itemsField As ItemType()
+        
+        <System.Xml.Serialization.XmlElementAttribute("Item", GetType(ItemType)),  _
+         System.Xml.Serialization.XmlElementAttribute("Message", GetType(MessageType)),  _
+         System.Xml.Serialization.XmlElementAttribute("Contact", GetType(ContactItemType))>  _
+        Public Property Items() As ItemType()
+            Get
+                Return itemsField
+            End Get
+            Set
+                itemsField = value
+            End Set
+        End Property
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/types"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class NonEmptyArrayOfAllItemsType
+        
+        Private itemsField As ItemType()
+        
+        <System.Xml.Serialization.XmlElementAttribute("Item", GetType(ItemType)),  _
+         System.Xml.Serialization.XmlElementAttribute("Message", GetType(MessageType)),  _
+         System.Xml.Serialization.XmlElementAttribute("Contact", GetType(ContactItemType))>  _
+        Public Property Items() As ItemType()
+            Get
+                Return itemsField
+            End Get
+            Set
+                itemsField = value
+            End Set
+        End Property
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/types"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class ArrayOfResolutionType
+        
+        Private resolutionField As ResolutionType()
+        
+        <System.Xml.Serialization.XmlElementAttribute("Resolution")>  _
+        Public Property Resolution() As ResolutionType()
+            Get
+                Return resolutionField
+            End Get
+            Set
+                resolutionField = value
+            End Set
+        End Property
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/types"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class ResolutionType
+        
+        Private mailboxField As EmailAddressType
+        
+        Private contactField As ContactItemType
+        
+        Public Property Mailbox() As EmailAddressType
+            Get
+                Return mailboxField
+            End Get
+            Set
+                mailboxField = value
+            End Set
+        End Property
+        
+        Public Property Contact() As ContactItemType
+            Get
+                Return contactField
+            End Get
+            Set
+                contactField = value
+            End Set
+        End Property
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlIncludeAttribute(GetType(MessageType)),  _
+     System.Xml.Serialization.XmlIncludeAttribute(GetType(ContactItemType)),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/types"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class ItemType
+        
+        Private mimeContentField As MimeContentType
+        
+        Private itemIdField As ItemIdType
+        
+        Private subjectField As String
+        
+        Private sensitivityField As SensitivityChoicesType
+        
+        Private sensitivityFieldSpecified As Boolean
+        
+        Public Property MimeContent() As MimeContentType
+            Get
+                Return mimeContentField
+            End Get
+            Set
+                mimeContentField = value
+            End Set
+        End Property
+        
+        Public Property ItemId() As ItemIdType
+            Get
+                Return itemIdField
+            End Get
+            Set
+                itemIdField = value
+            End Set
+        End Property
+        
+        Public Property Subject() As String
+            Get
+                Return subjectField
+            End Get
+            Set
+                subjectField = value
+            End Set
+        End Property
+        
+        Public Property Sensitivity() As SensitivityChoicesType
+            Get
+                Return sensitivityField
+            End Get
+            Set
+                sensitivityField = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlIgnoreAttribute()>  _
+        Public Property SensitivitySpecified() As Boolean
+            Get
+                Return sensitivityFieldSpecified
+            End Get
+            Set
+                sensitivityFieldSpecified = value
+            End Set
+        End Property
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/types"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class MessageType
+        Inherits ItemType
+        
+        Private toRecipientsField As EmailAddressType()
+        
+        Private fromField As SingleRecipientType
+        
+        Private isReadField As Boolean
+        
+        Private isReadFieldSpecified As Boolean
+        
+        <System.Xml.Serialization.XmlArrayItemAttribute("Mailbox", IsNullable:=false)>  _
+        Public Property ToRecipients() As EmailAddressType()
+            Get
+                Return toRecipientsField
+            End Get
+            Set
+                toRecipientsField = value
+            End Set
+        End Property
+        
+        Public Property From() As SingleRecipientType
+            Get
+                Return fromField
+            End Get
+            Set
+                fromField = value
+            End Set
+        End Property
+        
+        Public Property IsRead() As Boolean
+            Get
+                Return isReadField
+            End Get
+            Set
+                isReadField = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlIgnoreAttribute()>  _
+        Public Property IsReadSpecified() As Boolean
+            Get
+                Return isReadFieldSpecified
+            End Get
+            Set
+                isReadFieldSpecified = value
+            End Set
+        End Property
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/types"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class ContactItemType
+        Inherits ItemType
+        
+        Private displayNameField As String
+        
+        Private companyNameField As String
+        
+        Private emailAddressesField As EmailAddressDictionaryEntryType()
+        
+        Private physicalAddressesField As PhysicalAddressDictionaryEntryType()
+        
+        Private phoneNumbersField As PhoneNumberDictionaryEntryType()
+        
+        Private jobTitleField As String
+        
+        Public Property DisplayName() As String
+            Get
+                Return displayNameField
+            End Get
+            Set
+                displayNameField = value
+            End Set
+        End Property
+        
+        Public Property CompanyName() As String
+            Get
+                Return companyNameField
+            End Get
+            Set
+                companyNameField = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlArrayItemAttribute("Entry", IsNullable:=false)>  _
+        Public Property EmailAddresses() As EmailAddressDictionaryEntryType()
+            Get
+                Return emailAddressesField
+            End Get
+            Set
+                emailAddressesField = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlArrayItemAttribute("Entry", IsNullable:=false)>  _
+        Public Property PhysicalAddresses() As PhysicalAddressDictionaryEntryType()
+            Get
+                Return physicalAddressesField
+            End Get
+            Set
+                physicalAddressesField = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlArrayItemAttribute("Entry", IsNullable:=false)>  _
+        Public Property PhoneNumbers() As PhoneNumberDictionaryEntryType()
+            Get
+                Return phoneNumbersField
+            End Get
+            Set
+                phoneNumbersField = value
+            End Set
+        End Property
+        
+        Public Property JobTitle() As String
+            Get
+                Return jobTitleField
+            End Get
+            Set
+                jobTitleField = value
+            End Set
+        End Property
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/types"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class MimeContentType
+        
+        Private characterSetField As String
+        
+        Private valueField As String
+        
+        <System.Xml.Serialization.XmlAttributeAttribute()>  _
+        Public Property CharacterSet() As String
+            Get
+                Return characterSetField
+            End Get
+            Set
+                characterSetField = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlTextAttribute()>  _
+        Public Property Value() As String
+            Get
+                Return valueField
+            End Get
+            Set
+                valueField = value
+            End Set
+        End Property
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/types"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class EmailAddressType
+        
+        Private nameField As String
+        
+        Private emailAddressField As String
+        
+        Private routingTypeField As String
+        
+        Public Property Name() As String
+            Get
+                Return nameField
+            End Get
+            Set
+                nameField = value
+            End Set
+        End Property
+        
+        Public Property EmailAddress() As String
+            Get
+                Return emailAddressField
+            End Get
+            Set
+                emailAddressField = value
+            End Set
+        End Property
+        
+        Public Property RoutingType() As String
+            Get
+                Return routingTypeField
+            End Get
+            Set
+                routingTypeField = value
+            End Set
+        End Property
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/types"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class SingleRecipientType
+        
+        Private itemField As EmailAddressType
+        
+        <System.Xml.Serialization.XmlElementAttribute("Mailbox")>  _
+        Public Property Item() As EmailAddressType
+            Get
+                Return itemField
+            End Get
+            Set
+                itemField = value
+            End Set
+        End Property
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/types"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class EmailAddressDictionaryEntryType
+        
+        Private keyField As EmailAddressKeyType
+        
+        Private valueField As String
+        
+        <System.Xml.Serialization.XmlAttributeAttribute()>  _
+        Public Property Key() As EmailAddressKeyType
+            Get
+                Return keyField
+            End Get
+            Set
+                keyField = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlTextAttribute()>  _
+        Public Property Value() As String
+            Get
+                Return valueField
+            End Get
+            Set
+                valueField = value
+            End Set
+        End Property
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/types"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class PhoneNumberDictionaryEntryType
+        
+        Private keyField As PhoneNumberKeyType
+        
+        Private valueField As String
+        
+        <System.Xml.Serialization.XmlAttributeAttribute()>  _
+        Public Property Key() As PhoneNumberKeyType
+            Get
+                Return keyField
+            End Get
+            Set
+                keyField = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlTextAttribute()>  _
+        Public Property Value() As String
+            Get
+                Return valueField
+            End Get
+            Set
+                valueField = value
+            End Set
+        End Property
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/types"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class PhysicalAddressDictionaryEntryType
+        
+        Private streetField As String
+        
+        Private cityField As String
+        
+        Private stateField As String
+        
+        Private countryOrRegionField As String
+        
+        Private postalCodeField As String
+        
+        Private keyField As PhysicalAddressKeyType
+        
+        Public Property Street() As String
+            Get
+                Return streetField
+            End Get
+            Set
+                streetField = value
+            End Set
+        End Property
+        
+        Public Property City() As String
+            Get
+                Return cityField
+            End Get
+            Set
+                cityField = value
+            End Set
+        End Property
+        
+        Public Property State() As String
+            Get
+                Return stateField
+            End Get
+            Set
+                stateField = value
+            End Set
+        End Property
+        
+        Public Property CountryOrRegion() As String
+            Get
+                Return countryOrRegionField
+            End Get
+            Set
+                countryOrRegionField = value
+            End Set
+        End Property
+        
+        Public Property PostalCode() As String
+            Get
+                Return postalCodeField
+            End Get
+            Set
+                postalCodeField = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlAttributeAttribute()>  _
+        Public Property Key() As PhysicalAddressKeyType
+            Get
+                Return keyField
+            End Get
+            Set
+                keyField = value
+            End Set
+        End Property
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlIncludeAttribute(GetType(ItemIdType)),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/types"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public MustInherit Class BaseItemIdType
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/types"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class ItemIdType
+        Inherits BaseItemIdType
+        
+        Private idField As String
+        
+        Private changeKeyField As String
+        
+        <System.Xml.Serialization.XmlAttributeAttribute()>  _
+        Public Property Id() As String
+            Get
+                Return idField
+            End Get
+            Set
+                idField = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlAttributeAttribute()>  _
+        Public Property ChangeKey() As String
+            Get
+                Return changeKeyField
+            End Get
+            Set
+                changeKeyField = value
+            End Set
+        End Property
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlIncludeAttribute(GetType(FolderIdType)),  _
+     System.Xml.Serialization.XmlIncludeAttribute(GetType(DistinguishedFolderIdType)),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/types"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public MustInherit Class BaseFolderIdType
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/types"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class FolderIdType
+        Inherits BaseFolderIdType
+        
+        Private idField As String
+        
+        Private changeKeyField As String
+        
+        <System.Xml.Serialization.XmlAttributeAttribute()>  _
+        Public Property Id() As String
+            Get
+                Return idField
+            End Get
+            Set
+                idField = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlAttributeAttribute()>  _
+        Public Property ChangeKey() As String
+            Get
+                Return changeKeyField
+            End Get
+            Set
+                changeKeyField = value
+            End Set
+        End Property
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/types"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class DistinguishedFolderIdType
+        Inherits BaseFolderIdType
+        
+        Private idField As DistinguishedFolderIdNameType
+        
+        <System.Xml.Serialization.XmlAttributeAttribute()>  _
+        Public Property Id() As DistinguishedFolderIdNameType
+            Get
+                Return idField
+            End Get
+            Set
+                idField = value
+            End Set
+        End Property
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/types"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class TargetFolderIdType
+        
+        Private itemField As BaseFolderIdType
+        
+        <System.Xml.Serialization.XmlElementAttribute("DistinguishedFolderId", GetType(DistinguishedFolderIdType)),  _
+         System.Xml.Serialization.XmlElementAttribute("FolderId", GetType(FolderIdType))>  _
+        Public Property Item() As BaseFolderIdType
+            Get
+                Return itemField
+            End Get
+            Set
+                itemField = value
+            End Set
+        End Property
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/types"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class ItemResponseShapeType
+        
+        Private baseShapeField As DefaultShapeNamesType
+        
+        Public Property BaseShape() As DefaultShapeNamesType
+            Get
+                Return baseShapeField
+            End Get
+            Set
+                baseShapeField = value
+            End Set
+        End Property
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/types"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class FolderResponseShapeType
+        
+        Private baseShapeField As DefaultShapeNamesType
+        
+        Public Property BaseShape() As DefaultShapeNamesType
+            Get
+                Return baseShapeField
+            End Get
+            Set
+                baseShapeField = value
+            End Set
+        End Property
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlIncludeAttribute(GetType(IndexedPageViewType)),  _
+     System.Xml.Serialization.XmlIncludeAttribute(GetType(FractionalPageViewType)),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/messages"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public MustInherit Class BasePagingType
+        
+        Private maxEntriesReturnedField As Integer
+        
+        Private maxEntriesReturnedFieldSpecified As Boolean
+        
+        <System.Xml.Serialization.XmlAttributeAttribute()>  _
+        Public Property MaxEntriesReturned() As Integer
+            Get
+                Return maxEntriesReturnedField
+            End Get
+            Set
+                maxEntriesReturnedField = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlIgnoreAttribute()>  _
+        Public Property MaxEntriesReturnedSpecified() As Boolean
+            Get
+                Return maxEntriesReturnedFieldSpecified
+            End Get
+            Set
+                maxEntriesReturnedFieldSpecified = value
+            End Set
+        End Property
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/messages"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class IndexedPageViewType
+        Inherits BasePagingType
+        
+        Private offsetField As Integer
+        
+        Private basePointField As IndexBasePointType
+        
+        <System.Xml.Serialization.XmlAttributeAttribute()>  _
+        Public Property Offset() As Integer
+            Get
+                Return offsetField
+            End Get
+            Set
+                offsetField = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlAttributeAttribute()>  _
+        Public Property BasePoint() As IndexBasePointType
+            Get
+                Return basePointField
+            End Get
+            Set
+                basePointField = value
+            End Set
+        End Property
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/messages"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class FractionalPageViewType
+        Inherits BasePagingType
+        
+        Private numeratorField As Integer
+        
+        Private denominatorField As Integer
+        
+        <System.Xml.Serialization.XmlAttributeAttribute()>  _
+        Public Property Numerator() As Integer
+            Get
+                Return numeratorField
+            End Get
+            Set
+                numeratorField = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlAttributeAttribute()>  _
+        Public Property Denominator() As Integer
+            Get
+                Return denominatorField
+            End Get
+            Set
+                denominatorField = value
+            End Set
+        End Property
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/types"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class RestrictionType
+        
+        Private itemField As SearchExpressionType
+        
+        <System.Xml.Serialization.XmlElementAttribute("Contains", GetType(ContainsExpressionType))>  _
+        Public Property Item() As SearchExpressionType
+            Get
+                Return itemField
+            End Get
+            Set
+                itemField = value
+            End Set
+        End Property
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlIncludeAttribute(GetType(ContainsExpressionType)),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/types"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public MustInherit Class SearchExpressionType
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/types"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class ContainsExpressionType
+        Inherits SearchExpressionType
+        
+        Private itemField As BasePathToElementType
+        
+        Private constantField As ConstantValueType
+        
+        Private containmentModeField As ContainmentModeType
+        
+        Private containmentModeFieldSpecified As Boolean
+        
+        Private containmentComparisonField As ContainmentComparisonType
+        
+        Private containmentComparisonFieldSpecified As Boolean
+        
+        <System.Xml.Serialization.XmlElementAttribute("FieldURI", GetType(PathToUnindexedFieldType))>  _
+        Public Property Item() As BasePathToElementType
+            Get
+                Return itemField
+            End Get
+            Set
+                itemField = value
+            End Set
+        End Property
+        
+        Public Property Constant() As ConstantValueType
+            Get
+                Return constantField
+            End Get
+            Set
+                constantField = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlAttributeAttribute()>  _
+        Public Property ContainmentMode() As ContainmentModeType
+            Get
+                Return containmentModeField
+            End Get
+            Set
+                containmentModeField = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlIgnoreAttribute()>  _
+        Public Property ContainmentModeSpecified() As Boolean
+            Get
+                Return containmentModeFieldSpecified
+            End Get
+            Set
+                containmentModeFieldSpecified = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlAttributeAttribute()>  _
+        Public Property ContainmentComparison() As ContainmentComparisonType
+            Get
+                Return containmentComparisonField
+            End Get
+            Set
+                containmentComparisonField = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlIgnoreAttribute()>  _
+        Public Property ContainmentComparisonSpecified() As Boolean
+            Get
+                Return containmentComparisonFieldSpecified
+            End Get
+            Set
+                containmentComparisonFieldSpecified = value
+            End Set
+        End Property
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/types"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class ConstantValueType
+        
+        Private valueField As String
+        
+        <System.Xml.Serialization.XmlAttributeAttribute()>  _
+        Public Property Value() As String
+            Get
+                Return valueField
+            End Get
+            Set
+                valueField = value
+            End Set
+        End Property
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlIncludeAttribute(GetType(PathToUnindexedFieldType)),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/types"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public MustInherit Class BasePathToElementType
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/types"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class PathToUnindexedFieldType
+        Inherits BasePathToElementType
+        
+        Private fieldURIField As UnindexedFieldURIType
+        
+        <System.Xml.Serialization.XmlAttributeAttribute()>  _
+        Public Property FieldURI() As UnindexedFieldURIType
+            Get
+                Return fieldURIField
+            End Get
+            Set
+                fieldURIField = value
+            End Set
+        End Property
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/types"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class ItemChangeType
+        
+        Private itemField As BaseItemIdType
+        
+        Private updatesField As ItemChangeDescriptionType()
+        
+        <System.Xml.Serialization.XmlElementAttribute("ItemId", GetType(ItemIdType))>  _
+        Public Property Item() As BaseItemIdType
+            Get
+                Return itemField
+            End Get
+            Set
+                itemField = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlArrayItemAttribute("SetItemField", GetType(SetItemFieldType), IsNullable:=false)>  _
+        Public Property Updates() As ItemChangeDescriptionType()
+            Get
+                Return updatesField
+            End Get
+            Set
+                updatesField = value
+            End Set
+        End Property
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlIncludeAttribute(GetType(ItemChangeDescriptionType)),  _
+     System.Xml.Serialization.XmlIncludeAttribute(GetType(SetItemFieldType)),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/types"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public MustInherit Class ChangeDescriptionType
+        
+        Private itemField As BasePathToElementType
+        
+        <System.Xml.Serialization.XmlElementAttribute("FieldURI", GetType(PathToUnindexedFieldType))>  _
+        Public Property Item() As BasePathToElementType
+            Get
+                Return itemField
+            End Get
+            Set
+                itemField = value
+            End Set
+        End Property
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlIncludeAttribute(GetType(SetItemFieldType)),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/types"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public MustInherit Class ItemChangeDescriptionType
+        Inherits ChangeDescriptionType
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/types"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class SetItemFieldType
+        Inherits ItemChangeDescriptionType
+        
+        Private item1Field As ItemType
+        
+        <System.Xml.Serialization.XmlElementAttribute("Item", GetType(ItemType)),  _
+         System.Xml.Serialization.XmlElementAttribute("Message", GetType(MessageType)),  _
+         System.Xml.Serialization.XmlElementAttribute("Contact", GetType(ContactItemType))>  _
+        Public Property Item1() As ItemType
+            Get
+                Return item1Field
+            End Get
+            Set
+                item1Field = value
+            End Set
+        End Property
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/types"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class FolderChangeType
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/types")>  _
+    Public Enum ResponseClassType
+        
+        Success
+        
+        Warning
+        
+        [Error]
+    End Enum
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/messages")>  _
+    Public Enum ResponseCodeType
+        
+        NoError
+        
+        ErrorAccessDenied
+        
+        ErrorInvalidRequest
+        
+        ErrorItemNotFound
+        
+        ErrorNameResolutionMultipleResults
+        
+        ErrorNameResolutionNoResults
+    End Enum
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/types")>  _
+    Public Enum DistinguishedFolderIdNameType
+        
+        inbox
+        
+        contacts
+    End Enum
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/types")>  _
+    Public Enum DefaultShapeNamesType
+        
+        IdOnly
+        
+        [Default]
+        
+        AllProperties
+    End Enum
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/types")>  _
+    Public Enum ItemQueryTraversalType
+        
+        Shallow
+        
+        SoftDeleted
+        
+        Associated
+    End Enum
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/types")>  _
+    Public Enum FolderQueryTraversalType
+        
+        Shallow
+        
+        Deep
+        
+        SoftDeleted
+    End Enum
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/types")>  _
+    Public Enum IndexBasePointType
+        
+        Beginning
+        
+        [End]
+    End Enum
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/types")>  _
+    Public Enum ContainmentModeType
+        
+        FullString
+        
+        Prefixed
+        
+        Substring
+        
+        PrefixOnWords
+        
+        ExactPhrase
+    End Enum
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/types")>  _
+    Public Enum ContainmentComparisonType
+        
+        Exact
+        
+        IgnoreCase
+        
+        IgnoreNonSpacingCharacters
+        
+        Loose
+        
+        IgnoreCaseAndNonSpacingCharacters
+        
+        LooseAndIgnoreCase
+        
+        LooseAndIgnoreNonSpace
+        
+        LooseAndIgnoreCaseAndIgnoreNonSpace
+    End Enum
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/types")>  _
+    Public Enum UnindexedFieldURIType
+        
+        <System.Xml.Serialization.XmlEnumAttribute("item:Subject")>  _
+        itemSubject
+        
+        <System.Xml.Serialization.XmlEnumAttribute("message:IsRead")>  _
+        messageIsRead
+    End Enum
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/types")>  _
+    Public Enum MessageDispositionType
+        
+        SaveOnly
+        
+        SendOnly
+        
+        SendAndSaveCopy
+    End Enum
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/types")>  _
+    Public Enum ConflictResolutionType
+        
+        NeverOverwrite
+        
+        AutoResolve
+        
+        AlwaysOverwrite
+    End Enum
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/types")>  _
+    Public Enum CalendarItemCreateOrDeleteOperationType
+        
+        SendToNone
+        
+        SendOnlyToAll
+        
+        SendToAllAndSaveCopy
+    End Enum
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/types")>  _
+    Public Enum CalendarItemUpdateOperationType
+        
+        SendToNone
+        
+        SendOnlyToAll
+        
+        SendOnlyToChanged
+        
+        SendToAllAndSaveCopy
+        
+        SendToChangedAndSaveCopy
+    End Enum
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/types")>  _
+    Public Enum DisposalType
+        
+        HardDelete
+        
+        SoftDelete
+        
+        MoveToDeletedItems
+    End Enum
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/types")>  _
+    Public Enum SensitivityChoicesType
+        
+        Normal
+        
+        Personal
+        
+        [Private]
+        
+        Confidential
+    End Enum
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/types")>  _
+    Public Enum EmailAddressKeyType
+        
+        EmailAddress1
+        
+        EmailAddress2
+        
+        EmailAddress3
+    End Enum
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/types")>  _
+    Public Enum PhysicalAddressKeyType
+        
+        Home
+        
+        Business
+        
+        Other
+    End Enum
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/types")>  _
+    Public Enum PhoneNumberKeyType
+        
+        AssistantPhone
+        
+        BusinessFax
+        
+        BusinessPhone
+        
+        BusinessPhone2
+        
+        Callback
+        
+        CarPhone
+        
+        CompanyMainPhone
+        
+        HomeFax
+        
+        HomePhone
+        
+        HomePhone2
+        
+        Isdn
+        
+        MobilePhone
+        
+        OtherFax
+        
+        OtherTelephone
+        
+        Pager
+        
+        PrimaryPhone
+        
+        RadioPhone
+        
+        Telex
+        
+        TtyTddPhone
+    End Enum
 End Namespace

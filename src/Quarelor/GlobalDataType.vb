@@ -136,8 +136,8 @@ Public Class GlobalDataType
       tosave += Convert.ToBase64String(ms.GetBuffer())
 
       Try
-        Dim Key As [Byte]() = Convert.FromBase64String("REPLACE_WITH_BASE64_SETTINGS_KEY")
-        Dim IV As [Byte]() = Convert.FromBase64String("REPLACE_WITH_BASE64_SETTINGS_IV")
+        Dim Key As [Byte]() = Convert.FromBase64String("zOOb33+vEwm8vaColmYeaSzbED5OfbjYVC1SjRhCOQI=")
+        Dim IV As [Byte]() = Convert.FromBase64String("gLfpLhXhJEWuzih7oXr68Q==")
         ' Create a new Rijndael object.
         Dim RijndaelAlg As Rijndael = Rijndael.Create()
 
@@ -166,8 +166,8 @@ Public Class GlobalDataType
     Monitor.Enter(Me)
     Try
       Try
-        Dim Key As [Byte]() = Convert.FromBase64String("REPLACE_WITH_BASE64_SETTINGS_KEY")
-        Dim IV As [Byte]() = Convert.FromBase64String("REPLACE_WITH_BASE64_SETTINGS_IV")
+        Dim Key As [Byte]() = Convert.FromBase64String("zOOb33+vEwm8vaColmYeaSzbED5OfbjYVC1SjRhCOQI=")
+        Dim IV As [Byte]() = Convert.FromBase64String("gLfpLhXhJEWuzih7oXr68Q==")
         ' get the binary formatter, in case we need it
         bf = New BinaryFormatter
 
