@@ -739,6 +739,19 @@ Namespace EWS
     Partial Public Class ExchangeServiceBinding
         Inherits System.Web.Services.Protocols.SoapHttpClientProtocol
         
+        ''' <summary>
+        ''' An HTTP error other than a SOAP fault (500) is thrown as a WebException whose message
+        ''' reads "The request failed with HTTP status 401: Unauthorized.", as on .NET Framework:
+        ''' SyncUsers reads the status from the message. Mono's own message leaves the status out.
+        ''' </summary>
+        Protected Overrides Function GetWebResponse(ByVal request As System.Net.WebRequest) As System.Net.WebResponse
+            Dim response As System.Net.HttpWebResponse = CType(MyBase.GetWebResponse(request),System.Net.HttpWebResponse)
+            If CInt(response.StatusCode) >= 400 AndAlso response.StatusCode <> System.Net.HttpStatusCode.InternalServerError Then
+                Throw New System.Net.WebException("The request failed with HTTP status " & CInt(response.StatusCode) & ": " & response.StatusDescription & ".", Nothing, System.Net.WebExceptionStatus.ProtocolError, response)
+            End If
+            Return response
+        End Function
+        
         <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://schemas.microsoft.com/exchange/services/2006/messages/FindItem", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Bare)>  _
         Public Function FindItem(<System.Xml.Serialization.XmlElementAttribute("FindItem", [Namespace]:="http://schemas.microsoft.com/exchange/services/2006/messages")> ByVal FindItem1 As FindItemType) As <System.Xml.Serialization.XmlElementAttribute("FindItemResponse", [Namespace]:="http://schemas.microsoft.com/exchange/services/2006/messages")> FindItemResponseType
             Dim results() As Object = Me.Invoke("FindItem", New Object() {FindItem1})
@@ -1020,11 +1033,14 @@ Namespace EWS
         
         Private itemsField As ResponseMessageType()
         
+        Private itemsElementNameField() As ItemsChoiceType
+        
         <System.Xml.Serialization.XmlElementAttribute("FindItemResponseMessage", GetType(FindItemResponseMessageType)),  _
          System.Xml.Serialization.XmlElementAttribute("CreateItemResponseMessage", GetType(ItemInfoResponseMessageType)),  _
          System.Xml.Serialization.XmlElementAttribute("UpdateItemResponseMessage", GetType(ItemInfoResponseMessageType)),  _
          System.Xml.Serialization.XmlElementAttribute("DeleteItemResponseMessage", GetType(ResponseMessageType)),  _
-         System.Xml.Serialization.XmlElementAttribute("ResolveNamesResponseMessage", GetType(ResolveNamesResponseMessageType))>  _
+         System.Xml.Serialization.XmlElementAttribute("ResolveNamesResponseMessage", GetType(ResolveNamesResponseMessageType)),  _
+         System.Xml.Serialization.XmlChoiceIdentifierAttribute("ItemsElementName")>  _
         Public Property Items() As ResponseMessageType()
             Get
                 Return itemsField
@@ -1033,7 +1049,34 @@ Namespace EWS
                 itemsField = value
             End Set
         End Property
+        
+        <System.Xml.Serialization.XmlElementAttribute("ItemsElementName"),  _
+         System.Xml.Serialization.XmlIgnoreAttribute()>  _
+        Public Property ItemsElementName() As ItemsChoiceType()
+            Get
+                Return itemsElementNameField
+            End Get
+            Set
+                itemsElementNameField = value
+            End Set
+        End Property
     End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.microsoft.com/exchange/services/2006/messages", IncludeInSchema:=false)>  _
+    Public Enum ItemsChoiceType
+        
+        FindItemResponseMessage
+        
+        CreateItemResponseMessage
+        
+        UpdateItemResponseMessage
+        
+        DeleteItemResponseMessage
+        
+        ResolveNamesResponseMessage
+    End Enum
     
     <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3082"),  _
      System.SerializableAttribute(),  _
