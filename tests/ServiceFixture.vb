@@ -24,8 +24,9 @@ Public Class ServiceFixture
         GetType(QuarelorService).GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Service, args)
     End Sub
 
-    ''' <summary>Removes every user, so each test starts from an empty service.</summary>
-    Public Sub ClearUsers()
+    ''' <summary>Removes every user and setting, so each test starts from an empty service.</summary>
+    Public Sub Reset()
+        Service.GlobalData.SetGlobalSettings(New GlobalSettings)
         Dim users As Dictionary(Of String, SyncUser) = Nothing
         Service.GlobalData.GetUserDictionary(users)
         For Each id As String In users.Keys

@@ -11,7 +11,7 @@ Public Class WebTests
 
     Public Sub New(ByVal fixture As ServiceFixture)
         Me.fixture = fixture
-        fixture.ClearUsers()
+        fixture.Reset()
         admin.Post("adname=alice&adminPass=pw1&email=alice%40example.com&exten=101&vmPass=1234&postSubmit=Signup")
     End Sub
 

@@ -1,11 +1,13 @@
 ' Stand-in for Active Directory's LDAP service on port 389 (LDAP v3, BER over TCP). It answers
 ' a simple bind from accounts.txt (an anonymous bind succeeds, a wrong password gets
-' invalidCredentials), lists every account of the directory as the result of any search, and
-' closes on an unbind.
+' invalidCredentials), lists every account of the directory as the result of a search by a bound
+' account (an anonymous session, as in Active Directory, reads no entries), and closes on an
+' unbind.
 Public Module Ldap
 
     Public Sub Serve(ByVal client As TcpClient, ByVal data As DataFolder)
         Dim stream As NetworkStream = client.GetStream()
+        Dim bound As DataFolder.Account = Nothing
         Do
             Dim message As Ber = Ber.Read(stream)
             If message Is Nothing Then Exit Do
@@ -15,10 +17,11 @@ Public Module Ldap
                 Case &H60 ' BindRequest: version, name, simple [0] password
                     Dim name As String = Encoding.UTF8.GetString(op.Children(1).Value)
                     Dim password As String = Encoding.UTF8.GetString(op.Children(2).Value)
-                    Dim ok As Boolean = (name = "" AndAlso password = "") OrElse data.CheckPassword(name, password) IsNot Nothing
+                    bound = data.CheckPassword(name, password)
+                    Dim ok As Boolean = (name = "" AndAlso password = "") OrElse bound IsNot Nothing
                     Reply(stream, id, Result(&H61, If(ok, 0, 49), If(ok, "", "invalid credentials")))
                 Case &H63 ' SearchRequest: one entry per account, then done
-                    For Each account As DataFolder.Account In data.Accounts()
+                    For Each account As DataFolder.Account In If(bound Is Nothing, New List(Of DataFolder.Account), data.Accounts())
                         Reply(stream, id, New Ber(&H64, Ber.Text("cn=" & account.Name & ",cn=Users"), New Ber(&H30,
                             Attribute("objectClass", "user"), Attribute("sAMAccountName", account.Name),
                             Attribute("displayName", account.DisplayName), Attribute("mail", account.Email))))
