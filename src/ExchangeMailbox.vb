@@ -318,12 +318,13 @@ Public Class ExchangeMailbox
         Dim fromAddy As New SingleRecipientType()
         fromAddy.Item = New EmailAddressType()
 
-        If ReplyTo = "" Then
-            ' The find reads the IMAP id back from a sender of this form, so a ReplyTo address
-            ' leaves no id in the sender to recover.
-            fromAddy.Item.EmailAddress = "Quarelor Unified Message System - " & ImapID
-        Else
-            fromAddy.Item.EmailAddress = ReplyTo
+        ' The find reads the IMAP id back from a sender of this form, so the caller's address
+        ' goes into the reply-to address, never into the sender.
+        fromAddy.Item.EmailAddress = "Quarelor Unified Message System - " & ImapID
+        If ReplyTo <> "" Then
+            mess.ReplyTo = New EmailAddressType(0) {}
+            mess.ReplyTo(0) = New EmailAddressType()
+            mess.ReplyTo(0).EmailAddress = ReplyTo
         End If
 
 

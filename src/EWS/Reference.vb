@@ -1463,6 +1463,8 @@ Namespace EWS
         
         Private isReadFieldSpecified As Boolean
         
+        Private replyToField As EmailAddressType()
+        
         <System.Xml.Serialization.XmlArrayItemAttribute("Mailbox", IsNullable:=false)>  _
         Public Property ToRecipients() As EmailAddressType()
             Get
@@ -1498,6 +1500,16 @@ Namespace EWS
             End Get
             Set
                 isReadFieldSpecified = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlArrayItemAttribute("Mailbox", IsNullable:=false)>  _
+        Public Property ReplyTo() As EmailAddressType()
+            Get
+                Return replyToField
+            End Get
+            Set
+                replyToField = value
             End Set
         End Property
     End Class

@@ -3,7 +3,7 @@
 ' starting with "#" are skipped.
 '   accounts.txt            account|password|display name|email      (directory, EWS, LDAP, SMTP)
 '   contacts/ACCOUNT.txt    display name|phone,phone|email|street|city|state|postal code
-'   mailboxes/ACCOUNT/ID.eml and ID.txt (IsRead:, From:, Subject: lines)   (Exchange inboxes)
+'   mailboxes/ACCOUNT/ID.eml and ID.txt (IsRead:, From:, ReplyTo:, Subject: lines)   (Exchange inboxes)
 '   nbx.txt                 extension|voicemail password|readonly (third field optional)
 '   nbx/EXTENSION/*.wav     one voicemail each: caller number first in the name, date = file time
 '   nbx/EXTENSION/flags.txt uid|file name|flags   (kept by the NBX stand-in)
@@ -65,7 +65,7 @@ Public Class DataFolder
 
     ' ---- Exchange mailboxes ----
     Public Class MailItem
-        Public Id, Subject, From As String
+        Public Id, Subject, From, ReplyTo As String
         Public IsRead As Boolean
     End Class
 
@@ -85,16 +85,16 @@ Public Class DataFolder
                     If colon > 0 Then values(line.Substring(0, colon)) = line.Substring(colon + 1).Trim()
                 Next
                 result.Add(New MailItem With {.Id = Path.GetFileNameWithoutExtension(info), .IsRead = values.ContainsKey("IsRead") AndAlso Boolean.Parse(values("IsRead")),
-                    .From = If(values.ContainsKey("From"), values("From"), ""), .Subject = If(values.ContainsKey("Subject"), values("Subject"), "")})
+                    .From = If(values.ContainsKey("From"), values("From"), ""), .ReplyTo = If(values.ContainsKey("ReplyTo"), values("ReplyTo"), ""), .Subject = If(values.ContainsKey("Subject"), values("Subject"), "")})
             Next
             Return result
         End SyncLock
     End Function
 
     ' Stores a message as ID.eml beside ID.txt and returns the new item.
-    Public Function AddItem(ByVal account As String, ByVal mime() As Byte, ByVal from As String, ByVal isRead As Boolean) As MailItem
+    Public Function AddItem(ByVal account As String, ByVal mime() As Byte, ByVal from As String, ByVal replyTo As String, ByVal isRead As Boolean) As MailItem
         SyncLock Me
-            Dim item As New MailItem With {.Id = Guid.NewGuid().ToString("N"), .From = from, .IsRead = isRead}
+            Dim item As New MailItem With {.Id = Guid.NewGuid().ToString("N"), .From = from, .ReplyTo = replyTo, .IsRead = isRead}
             Using stream As New MemoryStream(mime)
                 item.Subject = If(MimeKit.MimeMessage.Load(stream).Subject, "")
             End Using
@@ -107,7 +107,7 @@ Public Class DataFolder
     Public Sub WriteItem(ByVal account As String, ByVal item As MailItem)
         SyncLock Me
             IO.File.WriteAllText(Path.Combine(MailboxFolder(account), item.Id & ".txt"),
-                "IsRead: " & item.IsRead & vbLf & "From: " & item.From & vbLf & "Subject: " & item.Subject & vbLf)
+                "IsRead: " & item.IsRead & vbLf & "From: " & item.From & vbLf & "ReplyTo: " & item.ReplyTo & vbLf & "Subject: " & item.Subject & vbLf)
         End SyncLock
     End Sub
 

@@ -76,7 +76,8 @@ Public Module Ews
                 For Each item As XElement In request.Element(m + "Items").Elements(t + "Message")
                     Dim from As XElement = item.Elements(t + "From").Elements(t + "Mailbox").FirstOrDefault()
                     Dim sender As String = If(from Is Nothing, "", If(from.Element(t + "Name"), from.Element(t + "EmailAddress")).Value)
-                    Dim created As DataFolder.MailItem = data.AddItem(account.Name, Convert.FromBase64String(item.Element(t + "MimeContent").Value), sender, CStr(item.Element(t + "IsRead")) = "true")
+                    Dim replyTo As String = String.Join(", ", item.Elements(t + "ReplyTo").Elements(t + "Mailbox").Elements(t + "EmailAddress").Select(Function(e) e.Value))
+                    Dim created As DataFolder.MailItem = data.AddItem(account.Name, Convert.FromBase64String(item.Element(t + "MimeContent").Value), sender, replyTo, CStr(item.Element(t + "IsRead")) = "true")
                     messages.Add(Message("CreateItem", "NoError", "", New XElement(m + "Items", New XElement(t + "Message", ItemId(created.Id)))))
                 Next
             Case "DeleteItem"

@@ -35,7 +35,7 @@ Public Module Smtp
                     Loop
                     For Each recipient As String In recipients
                         Dim account As DataFolder.Account = data.Accounts().FirstOrDefault(Function(a) String.Equals(a.Email, recipient, StringComparison.OrdinalIgnoreCase))
-                        data.AddItem(If(account Is Nothing, recipient, account.Name), Encoding.UTF8.GetBytes(message.ToString()), from, False)
+                        data.AddItem(If(account Is Nothing, recipient, account.Name), Encoding.UTF8.GetBytes(message.ToString()), from, "", False)
                     Next
                     writer.WriteLine("250 OK delivered")
                 Case "QUIT"
