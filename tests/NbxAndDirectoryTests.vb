@@ -83,9 +83,7 @@ Public Class NbxAndDirectoryTests
 
     <Fact>
     Public Sub SettingsPageSavesAndSecondSignupNeedsBothPasswords()
-        fixture.Reset()
-        Dim admin As New Browser
-        admin.Post("adname=alice&adminPass=alicepw&email=alice%40example.com&exten=101&vmPass=1234&postSubmit=Signup")
+        Dim admin As Browser = fixture.ResetWithAdmin()
         Assert.Contains("Nominal.", admin.Post("OwaFQDN=localhost&DomainName=localhost&NBXAddress=127.0.0.1&postSubmit=Update+Settings"))
         Assert.Contains("Quarelor Status Overview", admin.Get("?getSubmit=Home"))
         Dim signup As String = "adname=bob&email=bob%40example.com&exten=102&postSubmit=Signup"
@@ -98,9 +96,7 @@ Public Class NbxAndDirectoryTests
 
     <Fact>
     Public Sub RegistrationShowsTheUniqueIdAndRefusesAMalformedKey()
-        fixture.Reset()
-        Dim admin As New Browser
-        admin.Post("adname=alice&adminPass=alicepw&email=alice%40example.com&exten=101&vmPass=1234&postSubmit=Signup")
+        Dim admin As Browser = fixture.ResetWithAdmin()
         Assert.Matches("\[..\]:[0-9A-Z*#$%?]+", admin.Get("?getSubmit=Registration"))
         Assert.Contains("Invalid License", admin.Post("LicenseKey=NOT-A-KEY&postSubmit=Update+License"))
         Assert.Equal(0, fixture.Service.GlobalData.LicenseDaysLeft)

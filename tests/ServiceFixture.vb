@@ -34,6 +34,14 @@ Public Class ServiceFixture
         Next
     End Sub
 
+    ''' <summary>Empties the service and signs up its first user, the admin alice, in a new browser.</summary>
+    Public Function ResetWithAdmin() As Browser
+        Reset()
+        Dim admin As New Browser
+        admin.Post("adname=alice&adminPass=alicepw&email=alice%40example.com&exten=101&vmPass=1234&postSubmit=Signup")
+        Return admin
+    End Function
+
     Public Sub Dispose() Implements IDisposable.Dispose
         Invoke("OnStop", New Object() {})
     End Sub

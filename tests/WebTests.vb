@@ -7,12 +7,11 @@ Imports System.Diagnostics
 <Collection("service")>
 Public Class WebTests
     Private ReadOnly fixture As ServiceFixture
-    Private ReadOnly admin As New Browser
+    Private ReadOnly admin As Browser
 
     Public Sub New(ByVal fixture As ServiceFixture)
         Me.fixture = fixture
-        fixture.Reset()
-        admin.Post("adname=alice&adminPass=pw1&email=alice%40example.com&exten=101&vmPass=1234&postSubmit=Signup")
+        admin = fixture.ResetWithAdmin()
     End Sub
 
     Private Function User(ByVal id As String) As SyncUser
@@ -56,7 +55,7 @@ Public Class WebTests
     Public Sub LoginNeedsTheWindowsPasswordAndLogoutExpiresTheCookie()
         Dim visitor As New Browser
         Assert.Contains("Bad email address or password", visitor.Post("email=alice%40example.com&pass=wrong&postSubmit=Login"))
-        Assert.Contains("Quarelor Status Overview", visitor.Post("email=alice%40example.com&pass=pw1&postSubmit=Login"))
+        Assert.Contains("Quarelor Status Overview", visitor.Post("email=alice%40example.com&pass=alicepw&postSubmit=Login"))
         Assert.Equal(admin.Cookie, visitor.Cookie)
         visitor.Post("postSubmit=Logout")
         Assert.Equal("this has expired", visitor.Cookie)
