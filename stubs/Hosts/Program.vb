@@ -9,7 +9,8 @@ Module Program
         Serve(25, Sub(client) Smtp.Serve(client, data))
         Serve(143, Sub(client) Nbx.Serve(client, data))
         Serve(389, Sub(client) Ldap.Serve(client, data))
-        Serve(443, Sub(client) Ews.Serve(client, data, New Security.Cryptography.X509Certificates.X509Certificate2(args(1), "")))
+        Dim certificate As New Security.Cryptography.X509Certificates.X509Certificate2(args(1), "")
+        Serve(443, Sub(client) Ews.Serve(client, data, certificate))
         Console.WriteLine("Hosts listening on 127.0.0.1: 25 (SMTP), 143 (NBX IMAP), 389 (LDAP), 443 (EWS)")
         Thread.Sleep(Timeout.Infinite)
     End Sub
