@@ -322,6 +322,9 @@ Public Class HttpQuarelor
     Private Sub UpdateData()
         userList = quarelorHandler.getSyncUsers
     End Sub
+    Private Function isAdminUser(ByVal request As HttpListenerRequest) As Boolean
+        Return request.Cookies("User") IsNot Nothing AndAlso userList.ContainsKey(request.Cookies("User").Value) AndAlso userList(request.Cookies("User").Value).IsAdmin
+    End Function
 
     Private Function ParseArguments(ByVal resultString As String)
 
@@ -375,6 +378,9 @@ Public Class HttpQuarelor
     End Function
     Private Function Signup(ByVal request As HttpListenerRequest, ByVal postArguments As Dictionary(Of String, String), ByRef response As HttpListenerResponse, ByRef id As String, Optional ByVal fromAdmin As Boolean = False)
         Dim returnString As String = ""
+        If fromAdmin AndAlso Not isAdminUser(request) Then
+            Return ShowLoginScreen()
+        End If
         If postArguments.ContainsKey("email") And postArguments.ContainsKey("exten") And postArguments.ContainsKey("vmPass") And postArguments.ContainsKey("adminPass") Then
 
             Dim newUser As New SyncUser
@@ -445,13 +451,17 @@ Public Class HttpQuarelor
     End Function
     Private Function UpdateUsers(ByVal request As HttpListenerRequest, ByVal postArguments As Dictionary(Of String, String), ByRef response As HttpListenerResponse, Optional ByVal viewAll As Boolean = True)
         Dim returnString As String = ""
-        If request.Cookies("User") IsNot Nothing AndAlso userList.Count <> 0 Then
+        If request.Cookies("User") IsNot Nothing AndAlso userList.ContainsKey(request.Cookies("User").Value) Then
 
             Dim adminUser As SyncUser
             Dim updatedUsers As New Dictionary(Of String, SyncUser)
             Dim deletedUsers As New Dictionary(Of String, SyncUser)
 
             For Each user As KeyValuePair(Of String, SyncUser) In userList
+                ' Only an admin on Manage Users changes other users' records.
+                If user.Key <> request.Cookies("User").Value AndAlso Not (viewAll AndAlso isAdminUser(request)) Then
+                    Continue For
+                End If
                 Dim newUser As New SyncUser
                 newUser = user.Value
 
@@ -593,7 +603,9 @@ Public Class HttpQuarelor
     Private Function UpdateSettings(ByVal request As HttpListenerRequest, ByVal postArguments As Dictionary(Of String, String), ByRef response As HttpListenerResponse, ByVal settings As GlobalSettings)
 
         Dim returnString As String = ""
-
+        If Not isAdminUser(request) Then
+            Return ShowLoginScreen()
+        End If
 
         'Update SYSTEM settings
         If postArguments.ContainsKey("OwaFQDN") Then

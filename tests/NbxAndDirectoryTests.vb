@@ -85,6 +85,11 @@ Public Class NbxAndDirectoryTests
     Public Sub SettingsPageSavesAndSecondSignupNeedsBothPasswords()
         Dim admin As Browser = fixture.ResetWithAdmin()
         Assert.Contains("Nominal.", admin.Post("OwaFQDN=localhost&DomainName=localhost&NBXAddress=127.0.0.1&postSubmit=Update+Settings"))
+        ' Only an admin changes them.
+        Call New Browser().Post("OwaFQDN=elsewhere&DomainName=localhost&NBXAddress=127.0.0.1&postSubmit=Update+Settings")
+        Dim saved As GlobalSettings = Nothing
+        fixture.Service.GlobalData.GetGlobalSettings(saved)
+        Assert.Equal("localhost", saved.OwaFQDN)
         Assert.Contains("Quarelor Status Overview", admin.Get("?getSubmit=Home"))
         Dim signup As String = "adname=bob&email=bob%40example.com&exten=102&postSubmit=Signup"
         Assert.Contains("check your voicemail extension", New Browser().Post(signup & "&adminPass=bobpw&vmPass=0000"))

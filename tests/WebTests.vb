@@ -82,6 +82,12 @@ Public Class WebTests
         Assert.Equal("202", User(bob).VMExtension)
         Assert.Equal("bob@example.org", User(bob).Email)
         Assert.False(User(bob).IsAdmin)
+        ' Bob is no admin: his Update Users and Add User posts change no one else and add no one.
+        bobsBrowser.Post(admin.Cookie & "%5Bemail%5D=alice%40example.com&" & admin.Cookie & "%5Bdisabled%5D=true&" & bob & "%5Bemail%5D=bob%40example.org&postSubmit=Update+Users")
+        Assert.True(User(admin.Cookie).IsAdmin)
+        Assert.False(User(admin.Cookie).Disabled)
+        bobsBrowser.Post("adname=carol&adminPass=pw3&email=carol%40example.com&exten=103&vmPass=1&postSubmit=Add+User")
+        Assert.Equal(2, fixture.Service.GlobalData.UserCount)
     End Sub
 
     <Fact>
