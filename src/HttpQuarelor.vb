@@ -687,10 +687,10 @@ Public Class HttpQuarelor
                 & "<td style='width: 5em'><input type='checkbox' name='" & user.Key & "[disabled]' value='true' " & isDisabled & " /></td>" _
                 & "<td style='width: 5em'><input type='checkbox' name='" & user.Key & "[notify]' value='true' " & isNotify & " /></td>" _
                 & "<td style='width: 5em'><input type='checkbox' name='" & user.Key & "[delete]' value='true' /></td>" _
-                & "<td style='width: 10em'><input type='text' style='width: 10em;' name='" & user.Key & "[adname]' value='" & user.Value.ADAccount & "' /></td>" _
-                    & "<td style='width: 12em'><input type='text' style='width: 12em' name='" & user.Key & "[email]' value='" & user.Value.Email & "' /></td>" _
-                    & "<td style='width: 6em' align='center'><input type='text' style='width: 4em;' name='" & user.Key & "[exten]' value='" & user.Value.VMExtension & "' /></td>" _
-                    & "<td style='width: 10em'><a title=""" & user.Value.ExtendedErrorInformation & """>" & getStatusMessage(user.Value.Status) & "</a></td></tr>")
+                & "<td style='width: 10em'><input type='text' style='width: 10em;' name='" & user.Key & "[adname]' value='" & WebUtility.HtmlEncode(user.Value.ADAccount) & "' /></td>" _
+                    & "<td style='width: 12em'><input type='text' style='width: 12em' name='" & user.Key & "[email]' value='" & WebUtility.HtmlEncode(user.Value.Email) & "' /></td>" _
+                    & "<td style='width: 6em' align='center'><input type='text' style='width: 4em;' name='" & user.Key & "[exten]' value='" & WebUtility.HtmlEncode(user.Value.VMExtension) & "' /></td>" _
+                    & "<td style='width: 10em'><a title=""" & WebUtility.HtmlEncode(user.Value.ExtendedErrorInformation) & """>" & getStatusMessage(user.Value.Status) & "</a></td></tr>")
                 returnString &= "<tr><td colspan='10'><hr /</td></tr>"
             Next
 
@@ -717,9 +717,9 @@ Public Class HttpQuarelor
 
             returnString += String.Format("<tr><td style=""text-align:right;"">Status</td><td style=""text-align:left;width:160px;border-width:1px;border-style:solid;"">" & getStatusMessage(user.Status) & "</td></tr>" _
                 & "<tr><td style=""text-align:right;"">Disabled</td><td style=""text-align:left;""><input type='checkbox' name='" & userID & "[disabled]' value='true' " & isDisabled & " /></td></tr>" _
-                & "<tr><td style=""text-align:right;"">Login Name</td><td><input type='text' name='" & userID & "[adname]' value='" & user.ADAccount & "' /></td></tr>" _
-                & "<tr><td style=""text-align:right;"">Email Address</td><td><input type='text' name='" & userID & "[email]' value='" & user.Email & "' /></td></tr>" _
-                & "<tr><td style=""text-align:right;"">Extension</td><td><input type='text' name='" & userID & "[exten]' value='" & user.VMExtension & "' /></td></tr>" _
+                & "<tr><td style=""text-align:right;"">Login Name</td><td><input type='text' name='" & userID & "[adname]' value='" & WebUtility.HtmlEncode(user.ADAccount) & "' /></td></tr>" _
+                & "<tr><td style=""text-align:right;"">Email Address</td><td><input type='text' name='" & userID & "[email]' value='" & WebUtility.HtmlEncode(user.Email) & "' /></td></tr>" _
+                & "<tr><td style=""text-align:right;"">Extension</td><td><input type='text' name='" & userID & "[exten]' value='" & WebUtility.HtmlEncode(user.VMExtension) & "' /></td></tr>" _
                             & "<tr><td colspan=""2"" style=""text-align:right;""><input type='submit' id='submitid' name='postSubmit' value='Update Profile' /></td></tr>" _
                             & "</table></form>")
             returnString &= "<center><div style=""text-align:left;padding:4px;vertical-align: bottom;width:50%;border-width:1px;border-style:solid;"">" _
@@ -736,11 +736,11 @@ Public Class HttpQuarelor
         If showHeaderFooter Then
             returnString = ShowHeader(False)
         End If
-        returnString += "<form method='post'><table align='center'><tr valign='middle'><td>Windows login:</td><td><input type='text' id='passid' name='adname' value='" & user.ADAccount & "' /></td><td>" & showValidUserError(errorValue, WUBV_RESPONSE.WUBV_RESPONSE_BAD_AD_CREDS) & "</td></tr>" _
-            & "<tr><td>Windows login password:</td><td><input type='password' id='signupPass' name='adminPass' value='" & user.ADPassword & "'></td><td>" & showValidUserError(errorValue, WUBV_RESPONSE.WUBV_RESPONSE_BAD_AD_CREDS) & "</td></tr>" _
-            & "<tr><td>Email address:</td><td><input type='text' id='id' name='email' value='" & user.Email & "'/></td><td></td></tr>" _
-            & "<tr><td>NBX Extension:</td><td><input type='text' id='exten' name='exten' value='" & user.VMExtension & "'></td><td>" & showValidUserError(errorValue, WUBV_RESPONSE.WUBV_RESPONSE_BAD_VM_CREDS) & "</td></tr>" _
-            & "<tr><td>NBX voicemail password:</td><td><input type='password' id='passid' name='vmPass' value='" & user.VMPassword & "' /></td><td>" & showValidUserError(errorValue, WUBV_RESPONSE.WUBV_RESPONSE_BAD_VM_CREDS) & "</td></tr>" _
+        returnString += "<form method='post'><table align='center'><tr valign='middle'><td>Windows login:</td><td><input type='text' id='passid' name='adname' value='" & WebUtility.HtmlEncode(user.ADAccount) & "' /></td><td>" & showValidUserError(errorValue, WUBV_RESPONSE.WUBV_RESPONSE_BAD_AD_CREDS) & "</td></tr>" _
+            & "<tr><td>Windows login password:</td><td><input type='password' id='signupPass' name='adminPass' value='" & WebUtility.HtmlEncode(user.ADPassword) & "'></td><td>" & showValidUserError(errorValue, WUBV_RESPONSE.WUBV_RESPONSE_BAD_AD_CREDS) & "</td></tr>" _
+            & "<tr><td>Email address:</td><td><input type='text' id='id' name='email' value='" & WebUtility.HtmlEncode(user.Email) & "'/></td><td></td></tr>" _
+            & "<tr><td>NBX Extension:</td><td><input type='text' id='exten' name='exten' value='" & WebUtility.HtmlEncode(user.VMExtension) & "'></td><td>" & showValidUserError(errorValue, WUBV_RESPONSE.WUBV_RESPONSE_BAD_VM_CREDS) & "</td></tr>" _
+            & "<tr><td>NBX voicemail password:</td><td><input type='password' id='passid' name='vmPass' value='" & WebUtility.HtmlEncode(user.VMPassword) & "' /></td><td>" & showValidUserError(errorValue, WUBV_RESPONSE.WUBV_RESPONSE_BAD_VM_CREDS) & "</td></tr>" _
             & "<tr><td align='right' colspan='3'><input type='submit' id='submitid' name='postSubmit' value='Signup' /></td></tr></table></form>"
 
         If showHeaderFooter Then
@@ -809,11 +809,11 @@ Public Class HttpQuarelor
 
         returnString += "<form method='post'><table align='center'><tr valign='middle'><th colspan='3'>Add User</th></tr>" _
             & "<tr><td colspan='3'><hr /></td></tr>" _
-            & "<tr><td>Windows login:</td><td><input type='text' id='passid' name='adname' value='" & user.ADAccount & "' /></td><td>" & showValidUserError(errorValue, WUBV_RESPONSE.WUBV_RESPONSE_BAD_AD_CREDS) & "</td></tr>" _
-            & "<tr><td>Windows login password:</td><td><input type='password' id='signupPass' name='adminPass' value='" + user.ADPassword + "'></td><td>" & showValidUserError(errorValue, WUBV_RESPONSE.WUBV_RESPONSE_BAD_AD_CREDS) & "</td></tr>" _
-            & "<tr><td>Email address:</td><td><input type='text' id='id' name='email' value='" + user.Email + "'/></td><td></td></tr>" _
-            & "<tr><td>NBX Extension:</td><td><input type='text' id='exten' name='exten' value='" + user.VMExtension + "'></td><td>" & showValidUserError(errorValue, WUBV_RESPONSE.WUBV_RESPONSE_BAD_VM_CREDS) & "</td></tr>" _
-            & "<tr><td>NBX voicemail password:</td><td><input type='password' id='passid' name='vmPass' value='" + user.VMPassword + "' /></td><td>" & showValidUserError(errorValue, WUBV_RESPONSE.WUBV_RESPONSE_BAD_VM_CREDS) & "</td></tr>" _
+            & "<tr><td>Windows login:</td><td><input type='text' id='passid' name='adname' value='" & WebUtility.HtmlEncode(user.ADAccount) & "' /></td><td>" & showValidUserError(errorValue, WUBV_RESPONSE.WUBV_RESPONSE_BAD_AD_CREDS) & "</td></tr>" _
+            & "<tr><td>Windows login password:</td><td><input type='password' id='signupPass' name='adminPass' value='" + WebUtility.HtmlEncode(user.ADPassword) + "'></td><td>" & showValidUserError(errorValue, WUBV_RESPONSE.WUBV_RESPONSE_BAD_AD_CREDS) & "</td></tr>" _
+            & "<tr><td>Email address:</td><td><input type='text' id='id' name='email' value='" + WebUtility.HtmlEncode(user.Email) + "'/></td><td></td></tr>" _
+            & "<tr><td>NBX Extension:</td><td><input type='text' id='exten' name='exten' value='" + WebUtility.HtmlEncode(user.VMExtension) + "'></td><td>" & showValidUserError(errorValue, WUBV_RESPONSE.WUBV_RESPONSE_BAD_VM_CREDS) & "</td></tr>" _
+            & "<tr><td>NBX voicemail password:</td><td><input type='password' id='passid' name='vmPass' value='" + WebUtility.HtmlEncode(user.VMPassword) + "' /></td><td>" & showValidUserError(errorValue, WUBV_RESPONSE.WUBV_RESPONSE_BAD_VM_CREDS) & "</td></tr>" _
             & "<tr><td align='center' colspan='3'><input type='submit' id='submitid' name='postSubmit' value='Add User' /></td></tr></table></form>"
 
         returnString &= "<center><div style=""text-align:left;padding:4px;vertical-align: bottom;width:30%;border-width:1px;border-style:solid;"">" _
@@ -948,9 +948,9 @@ Public Class HttpQuarelor
 
         returnString += "<form method='post'><table align='center'><tr valign='middle'><th colspan='3'>Manage Settings</th></tr><tr><td colspan=""3""><hr /></td></tr>"
 
-        returnString += String.Format("<tr><td>FQDN of Outlook Web Access Server</td><td><input type='text' name='OwaFQDN' value='" & settings.OwaFQDN & "' /></td><td>" & ShowSettingsError(errorValue, CGS_RESPONSE.CGS_RESPONSE_CANNOT_CONNECT_TO_OWA) & "</td></tr>" _
-            & "<tr><td>Domain Name</td><td><input type='text' name='DomainName' value='" & settings.DomainName & "' /></td><td>" & ShowSettingsError(errorValue, CGS_RESPONSE.CGS_RESPONSE_BAD_GC) & "</td></tr>" _
-            & "<tr><td>NBX Address</td><td><input type='text' name='NBXAddress' value='" & settings.NBXAddress & "' /></td><td>" & ShowSettingsError(errorValue, CGS_RESPONSE.CGS_RESPONSE_CANNOT_CONNECT_TO_NBX) & "</td></tr>" _
+        returnString += String.Format("<tr><td>FQDN of Outlook Web Access Server</td><td><input type='text' name='OwaFQDN' value='" & WebUtility.HtmlEncode(settings.OwaFQDN) & "' /></td><td>" & ShowSettingsError(errorValue, CGS_RESPONSE.CGS_RESPONSE_CANNOT_CONNECT_TO_OWA) & "</td></tr>" _
+            & "<tr><td>Domain Name</td><td><input type='text' name='DomainName' value='" & WebUtility.HtmlEncode(settings.DomainName) & "' /></td><td>" & ShowSettingsError(errorValue, CGS_RESPONSE.CGS_RESPONSE_BAD_GC) & "</td></tr>" _
+            & "<tr><td>NBX Address</td><td><input type='text' name='NBXAddress' value='" & WebUtility.HtmlEncode(settings.NBXAddress) & "' /></td><td>" & ShowSettingsError(errorValue, CGS_RESPONSE.CGS_RESPONSE_CANNOT_CONNECT_TO_NBX) & "</td></tr>" _
             & "</table>")
 
         returnString += "<p align='center'><input type='submit' id='submitid' name='postSubmit' value='Update Settings' /></p></form>"
@@ -1134,7 +1134,7 @@ Public Class HttpQuarelor
 
 
         returnString += String.Format("<form method='post'><table align='center'><tr valign='middle'><th colspan='3'>License Settings</th></tr><tr><td colspan=""3""><hr /></td></tr>" _
-         & "<tr><td>Your Unique ID</td><td>&nbsp;</td><td style=""font-weight:bold;font-size:12px;border-width:1px;border-style:solid;"">" & GlobalData.RegistrationUniqueId & "</td></tr><tr><td>License Key</td><td colspan=""2""><input type='text' name='LicenseKey' style=""font-size:9px;width:275px;"" value='" & settings.LicenseKey & "' /></td><td>" & errorBox & "</td></tr>" _
+         & "<tr><td>Your Unique ID</td><td>&nbsp;</td><td style=""font-weight:bold;font-size:12px;border-width:1px;border-style:solid;"">" & GlobalData.RegistrationUniqueId & "</td></tr><tr><td>License Key</td><td colspan=""2""><input type='text' name='LicenseKey' style=""font-size:9px;width:275px;"" value='" & WebUtility.HtmlEncode(settings.LicenseKey) & "' /></td><td>" & errorBox & "</td></tr>" _
          & "</table>")
         returnString += "<p align='center'><input type='submit' id='submitid' name='postSubmit' value='Update License' /></p></form>"
 
@@ -1172,9 +1172,9 @@ Public Class HttpQuarelor
 
         For Each userEntry As KeyValuePair(Of String, SyncUser) In users
             If Not userEntry.Value.Status = SyncStatus.SyncStatus_SYNC_OK Then
-                returnString += "<tr><td style=""text-align:left;"">" & userEntry.Value.ADAccount _
-                    & "</td><td style=""text-align:left;"">" & userEntry.Value.Email _
-                    & "</td><td style=""text-align:left;"">" & userEntry.Value.VMExtension _
+                returnString += "<tr><td style=""text-align:left;"">" & WebUtility.HtmlEncode(userEntry.Value.ADAccount) _
+                    & "</td><td style=""text-align:left;"">" & WebUtility.HtmlEncode(userEntry.Value.Email) _
+                    & "</td><td style=""text-align:left;"">" & WebUtility.HtmlEncode(userEntry.Value.VMExtension) _
                     & "</td><td style=""text-align:left;"">" & getStatusMessage(userEntry.Value.Status) & "</td></tr>"
             End If
         Next

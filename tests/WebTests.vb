@@ -46,8 +46,9 @@ Public Class WebTests
         Assert.True(User(admin.Cookie).IsAdmin)
         Assert.Equal("alice@example.com", User(admin.Cookie).Email)
         ' A later sign-up is checked against the NBX; with no NBX address set it is refused.
-        Dim page As String = New Browser().Post("adname=carol&adminPass=pw3&email=carol%40example.com&exten=103&vmPass=1&postSubmit=Signup")
+        Dim page As String = New Browser().Post("adname=carol&adminPass=pw3&email=c.o%27neil%40example.com&exten=103&vmPass=1&postSubmit=Signup")
         Assert.Contains("Could not communicate with NBX", page)
+        Assert.Contains("value='c.o&#39;neil@example.com'", page)
         Assert.Equal(1, fixture.Service.GlobalData.UserCount)
     End Sub
 
@@ -66,8 +67,10 @@ Public Class WebTests
     Public Sub ManageUsersUpdatesDisablesAndDeletes()
         Dim bob As String = AddBob()
         Assert.Contains("bob@example.com", admin.Get("?getSubmit=Manage+Users"))
-        admin.Post(admin.Cookie & "%5Bemail%5D=alice%40example.com&" & bob & "%5Bemail%5D=robert%40example.com&" & bob & "%5Bdisabled%5D=true&postSubmit=Update+Users")
-        Assert.Equal("robert@example.com", User(bob).Email)
+        admin.Post(admin.Cookie & "%5Bemail%5D=alice%40example.com&" & bob & "%5Bemail%5D=o%27brien%40example.com&" & bob & "%5Bdisabled%5D=true&postSubmit=Update+Users")
+        Assert.Equal("o'brien@example.com", User(bob).Email)
+        ' The form shows the address whole, so it is posted back unchanged.
+        Assert.Contains("value='o&#39;brien@example.com'", admin.Get("?getSubmit=Manage+Users"))
         Assert.True(User(bob).Disabled)
         admin.Post(admin.Cookie & "%5Bemail%5D=alice%40example.com&" & bob & "%5Bemail%5D=robert%40example.com&" & bob & "%5Bdelete%5D=true&postSubmit=Update+Users")
         Assert.Equal(1, fixture.Service.GlobalData.UserCount)
