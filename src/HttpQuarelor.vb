@@ -295,22 +295,12 @@ Public Class HttpQuarelor
         End Try
     End Sub
     Private Function getGooberUser(ByVal gooberString As String)
-        Dim sha512 As New SHA256Managed()
-
-
-        Dim sha512Bytes As Byte() = Nothing
         Dim user As String = Nothing
-        sha512Bytes = Nothing
         For Each u As KeyValuePair(Of String, SyncUser) In userList
-            user = (u.Key & u.Value.ADPassword)
-            sha512Bytes = sha512.ComputeHash(System.Text.Encoding.Default.GetBytes(user))
+            ' The token last mailed to the user; a user who was never mailed has none.
+            user = u.Value._gooberToken
 
-            user = Nothing
-            For Each b As Byte In sha512Bytes
-                user += b.ToString("x2")
-            Next
-
-            If user = gooberString Then
+            If user <> "" AndAlso user = gooberString Then
                 Return u.Key
             End If
 

@@ -490,8 +490,8 @@ Public Class QuarelorService
     End Sub
 
     ''' <summary>
-    ''' whom is passed ByRef so the Notify change reaches the caller's copy, which is then placed in
-    ''' tempdictionary.
+    ''' whom is passed ByRef so the Notify change and the link's token reach the caller's copy, which
+    ''' is then placed in tempdictionary.
     ''' </summary>
     Public Sub SendProfileUpdateNotification(ByVal theKey As String, ByRef whom As Quarelor.SyncUser)
         '/Sends a notification about changing the login information, but only if we don't know we can't access
@@ -503,18 +503,15 @@ Public Class QuarelorService
 
 
         Try
-            Dim mySha As SHA256Managed = New SHA256Managed
-            Dim hashBytes As Byte() = Nothing
+            Dim tokenBytes(31) As Byte
 
-            ' The link token is SHA-256 of the key followed by the password, written as lowercase
-            ' hex: 32 bytes give 64 characters. Encoding.Default is the machine's ANSI code page,
-            ' so the token depends on it.
-            Dim tempkey As String = theKey & whom.ADPassword
-            hashBytes = mySha.ComputeHash(System.Text.Encoding.Default.GetBytes(tempkey))
+            ' The link token is 32 random bytes written as lowercase hex (64 characters), new with
+            ' every mail; the web UI finds the user by the token last mailed.
+            RandomNumberGenerator.Create().GetBytes(tokenBytes)
 
-            tempkey = String.Empty
+            Dim tempkey As String = String.Empty
 
-            For Each b As Byte In hashBytes
+            For Each b As Byte In tokenBytes
                 tempkey &= b.ToString("x2")
             Next
 
@@ -532,6 +529,7 @@ Public Class QuarelorService
             smtpClient.Send(mail)
             ' Cleared only after Send succeeds.
             whom.Notify = False
+            whom._gooberToken = tempkey
 
 
         Catch ex As Exception

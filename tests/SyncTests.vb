@@ -111,14 +111,27 @@ Public Class NotificationTests
         Assert.Empty(Directory.GetFiles(MailboxFolder("carol"), "*.eml"))
         service.SyncUsers()
         Assert.False(SyncTests.UserAfter(service, "carol-id").Notify)
-        Dim mail As MimeKit.MimeMessage = MimeKit.MimeMessage.Load(Directory.GetFiles(MailboxFolder("carol"), "*.eml")(0))
+        Dim firstMail As String = Directory.GetFiles(MailboxFolder("carol"), "*.eml")(0)
+        Dim mail As MimeKit.MimeMessage = MimeKit.MimeMessage.Load(firstMail)
         Assert.Equal("Please update your Quarelor profile", mail.Subject)
         Dim link As String = Text.RegularExpressions.Regex.Match(mail.HtmlBody, "\?goober=[0-9a-f]{64}").Value
 
+        ' Notified again, carol gets a link of her own that is not the first one.
+        Dim notified As SyncUser = SyncTests.UserAfter(service, "carol-id")
+        notified.Notify = True
+        service.GlobalData.UpdateUserByID("carol-id", notified)
+        service.SyncUsers()
+        Dim secondMail As String = Array.Find(Directory.GetFiles(MailboxFolder("carol"), "*.eml"), Function(f) f <> firstMail)
+        Dim secondLink As String = Text.RegularExpressions.Regex.Match(MimeKit.MimeMessage.Load(secondMail).HtmlBody, "\?goober=[0-9a-f]{64}").Value
+        Assert.NotEqual(link, secondLink)
+
         fixture.Reset()
-        fixture.Service.GlobalData.AddUser("carol-id", user)
+        fixture.Service.GlobalData.AddUser("carol-id", SyncTests.UserAfter(service, "carol-id"))
+        Dim stale As New Browser
+        stale.Get(link)
+        Assert.Equal("this has expired", stale.Cookie)
         Dim browser As New Browser
-        Assert.Contains("My Credentials", browser.Get(link))
+        Assert.Contains("My Credentials", browser.Get(secondLink))
         Assert.Equal("carol-id", browser.Cookie)
     End Sub
 End Class

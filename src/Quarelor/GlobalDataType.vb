@@ -317,6 +317,7 @@ Public Class GlobalDataType
             .LastReadChangeStates = nKeyValuePair.Value.LastReadChangeStates
             ._preventSyncUntil = nKeyValuePair.Value._preventSyncUntil
             .Notify = nKeyValuePair.Value.Notify
+            ._gooberToken = nKeyValuePair.Value._gooberToken
           End With
           _UserList.Item(nKeyValuePair.Key) = nUserToReplace
         End If

@@ -15,6 +15,8 @@ Public Class SyncUser
     Private _VMPassword As String = String.Empty
     Private _Email As String = String.Empty
     Friend _preventSyncUntil As Date = DateTime.MinValue
+    ' The token of the last profile-update link mailed to the user; absent from older Settings files.
+    <System.Runtime.Serialization.OptionalField()> Friend _gooberToken As String
 
     ''' <summary>
     ''' Every credential setter clears the sync block and resets Status to verifying, so a changed
