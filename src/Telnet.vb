@@ -173,13 +173,13 @@ Public Class Telnet
                     debugPrint("IAC DONT BINARY" & vbCrLf)
                     ' Byte 254 is DONT, which declines an option the server offered with WILL.
                     ' WONT is used instead when the server sent DO.
-                    sendstr(Chr(tlntIAC) & Chr(254) & "" & Chr(1))
+                    sendstr(Chr(tlntIAC) & Chr(254) & "" & Chr(0))
                 ElseIf theSecondChar = tlntDO Then
                     debugPrint("IAC WONT BINARY" & vbCrLf)
-                    sendstr(Chr(tlntIAC) & Chr(tlntWONT) & "" & Chr(1))
+                    sendstr(Chr(tlntIAC) & Chr(tlntWONT) & "" & Chr(0))
                     doEcho = False
                 End If
-                ' Every listed option ends in Exit Sub, so the WONT fallback below only answers
+                ' Every listed option ends in Exit Sub, so the fallback below only answers
                 ' options not in this list. A verb that no branch inside a case handles gets no
                 ' reply at all.
                 Exit Sub
@@ -288,9 +288,12 @@ Public Class Telnet
         ' "WON'T" seems to be a safe answer
 
         debugPrint("IAC WONT [UNKNOWN] - " & Str(theThirdChar))
-        ' This is sent for DO and WILL alike, so the server is told this side will not use the
-        ' option even when the server only offered it.
-        sendstr(Chr(tlntIAC) & Chr(tlntWONT) & Chr(theThirdChar))
+        ' An option the server offers with WILL is refused with DONT (254); any other verb gets WONT.
+        If theSecondChar = tlntWILL Then
+            sendstr(Chr(tlntIAC) & Chr(254) & Chr(theThirdChar))
+        Else
+            sendstr(Chr(tlntIAC) & Chr(tlntWONT) & Chr(theThirdChar))
+        End If
 
     End Sub
 
@@ -442,6 +445,11 @@ Public Class Telnet
                     lastResponse = ""
                     Return False
                 End Try
+                ' No bytes means the server has closed the connection, so MustHave can no longer come.
+                If nobytes = 0 And Not CaptionRequired Then
+                    lastResponse = ""
+                    Return False
+                End If
 
                 ' ASCII decoding turns bytes above 127 into '?'. No option negotiation happens in
                 ' this method, so any telnet commands that arrive end up in lastResponse.
@@ -626,8 +634,9 @@ Public Class Telnet
 
         ' And evaluates both sides, so WaitForAll runs even when isConnected is False. It drains
         ' output that has already arrived before theString is sent, so lastResponse holds that
-        ' earlier output rather than the reply.
-        If isConnected() And WaitForAll(0, expectPrompt) Then
+        ' earlier output rather than the reply. With no prompt and no output pending there is
+        ' nothing to wait for, and theString is sent at once.
+        If isConnected() And ((expectPrompt = "" AndAlso Not dataReady()) OrElse WaitForAll(0, expectPrompt)) Then
             debugPrint(theString)
             sendstr(theString)
             Return (True)

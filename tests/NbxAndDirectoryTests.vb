@@ -63,6 +63,24 @@ Public Class NbxAndDirectoryTests
     End Sub
 
     <Fact>
+    Public Sub TelnetSendsWithoutAPromptAndStopsWaitingWhenTheServerCloses()
+        Dim server As New Sockets.TcpListener(IPAddress.Loopback, 0)
+        server.Start()
+        Dim conn As New Telnet("127.0.0.1", CType(server.LocalEndpoint, IPEndPoint).Port)
+        Dim peer As Sockets.TcpClient = server.AcceptTcpClient()
+        ' No prompt asked for and no output pending: the command goes out at once.
+        Dim sent As Threading.Tasks.Task(Of Boolean) = Threading.Tasks.Task.Run(Function() conn.QuickSend("", "? NOOP"))
+        Assert.True(sent.Wait(10000) AndAlso sent.Result)
+        Assert.Equal("? NOOP", New StreamReader(peer.GetStream()).ReadLine())
+        ' The server closes before the awaited text came: the wait ends unanswered.
+        peer.Close()
+        Dim waited As Threading.Tasks.Task(Of Boolean) = Threading.Tasks.Task.Run(Function() conn.WaitForAll(0, "completed"))
+        Assert.True(waited.Wait(10000))
+        Assert.False(waited.Result)
+        server.Stop()
+    End Sub
+
+    <Fact>
     Public Sub WouldUserBeValidChecksTheNbxThenTheDirectory()
         Dim check As QuarelorResponseHandler = Handler(Settings())
         Assert.Equal(WUBV_RESPONSE.WUBV_RESPONSE_OK, check.WouldUserBeValid(NewUser("bob", "bobpw", "102", "4321")))
