@@ -408,11 +408,12 @@ Public Class ExchangeMailbox
 
             Dim delRes As DeleteItemResponseType = ewsClient.DeleteItem(delItem)
 
-            If delRes.ResponseMessages.Items.Length > 0 Then
-                If delRes.ResponseMessages.Items(0).ResponseClass <> ResponseClassType.Success Then
+            ' One response per message: any of them failing means not all were deleted.
+            For Each delResp As ResponseMessageType In delRes.ResponseMessages.Items
+                If delResp.ResponseClass <> ResponseClassType.Success Then
                     Throw New Exception("Exchange messages not deleted.")
                 End If
-            End If
+            Next
 
         End If
 
@@ -481,10 +482,12 @@ Public Class ExchangeMailbox
             ' Access the response messages.
             Dim msgs As ArrayOfResponseMessagesType = updRes.ResponseMessages
 
-            ' Only the first response code is checked.
-            If msgs.Items(0).ResponseCode <> ResponseCodeType.NoError Then
-                Throw New Exception("Could not update all messages")
-            End If
+            ' One response per message: any of them failing means not all were updated.
+            For Each updResp As ResponseMessageType In msgs.Items
+                If updResp.ResponseCode <> ResponseCodeType.NoError Then
+                    Throw New Exception("Could not update all messages")
+                End If
+            Next
 
         End If
 

@@ -43,6 +43,16 @@ Public Class ExchangeTests
     End Sub
 
     <Fact>
+    Public Sub UpdateAndDeleteReportAMessageAfterTheFirstThatFails()
+        ' The second message was deleted in Exchange meanwhile, so the server answers it with an error.
+        Dim kept As ExchangeMailbox.ExchangeMessage = Create("9003", False)
+        Dim gone As ExchangeMailbox.ExchangeMessage = Create("9004", False)
+        mailbox.DeleteExchangeMessages(New ExchangeMailbox.ExchangeMessage() {gone})
+        Assert.Throws(Of Exception)(Sub() mailbox.UpdateReadStatuses(New ExchangeMailbox.ExchangeMessage() {kept, gone}))
+        Assert.Throws(Of Exception)(Sub() mailbox.DeleteExchangeMessages(New ExchangeMailbox.ExchangeMessage() {kept, gone}))
+    End Sub
+
+    <Fact>
     Public Sub ContactWithoutAddressIsResolvedByName()
         Dim contacts() As EWS.ContactItemType = New ExchangeMailbox(NewUser("alice", "alicepw", "101", "1234"), Settings()).GetUserContacts()
         Assert.Equal(2, contacts.Length)
