@@ -59,28 +59,29 @@ Public Class HttpQuarelor
     End Sub
     Private Sub ProcessRequest(ByVal result As IAsyncResult)
         Dim currentListener As HttpListener = CType(result.AsyncState, HttpListener)
-
-        Dim context As HttpListenerContext = currentListener.EndGetContext(result)
-
-        Dim request As HttpListenerRequest = context.Request
-        Dim response As HttpListenerResponse = context.Response
-
+        Dim response As HttpListenerResponse = Nothing
         Dim responseString As String = ""
 
-        Dim resultString As Match = Regex.Match(request.Url.ToString(), "(?<=(/\?)).*")
-        Dim parametersString As String = ""
-        If (resultString.Success) Then
-            parametersString = resultString.Value
-        End If
-
-
-        Dim parametersList As Dictionary(Of String, String) = ParseArguments(parametersString)
-
+        ' Inside the Try, so that a failed request still re-arms the listener in the Catch.
         Try
+            Dim context As HttpListenerContext = currentListener.EndGetContext(result)
+
+            Dim request As HttpListenerRequest = context.Request
+            response = context.Response
+
+            Dim resultString As Match = Regex.Match(request.Url.ToString(), "(?<=(/\?)).*")
+            Dim parametersString As String = ""
+            If (resultString.Success) Then
+                parametersString = resultString.Value
+            End If
+
+
+            Dim parametersList As Dictionary(Of String, String) = ParseArguments(parametersString)
+
             If request.Url.ToString().Contains(".png") Or request.Url.ToString().Contains(".css") Then
                 Dim fileName As String = request.Url.ToString().Substring(request.Url.ToString().LastIndexOf("/") + 1, request.Url.ToString().Length - request.Url.ToString().LastIndexOf("/") - 1)
 
-                fileName = Path.GetDirectoryName([Assembly].GetExecutingAssembly().Location) + "\" + fileName
+                fileName = Path.GetDirectoryName([Assembly].GetExecutingAssembly().Location) + "\" + Path.GetFileName(fileName)
                 Dim fstrm As New System.IO.FileStream(fileName, IO.FileMode.Open)
                 Dim myData(fstrm.Length - 1) As Byte
                 fstrm.Read(myData, 0, fstrm.Length)
@@ -981,6 +982,7 @@ Public Class HttpQuarelor
                 preRetString.Add(EventLogEntry.TimeGenerated.ToShortDateString() + " " + EventLogEntry.TimeGenerated.ToShortTimeString() + " : " + vbCrLf + vbTab + EventLogEntry.Message.Replace(vbCrLf, vbCrLf + vbTab))
             End If
         Next
+        appEventLog.Dispose()
         preRetString.Reverse()
         For Each s As String In preRetString
             retString += s + vbCrLf + vbCrLf

@@ -251,6 +251,7 @@ Public Class QuarelorService
                     ' block on a full output pipe.
                     Console.WriteLine(mp3exe.StandardOutput.ReadToEnd())
                     mp3exe.WaitForExit()
+                    mp3exe.Dispose()
 
                     '/The file is now encoded. Remove the temp wav file.
                     File.Delete(tempWavePath)
