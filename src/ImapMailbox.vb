@@ -110,12 +110,14 @@ Public Class ImapMailbox
         conn.WaitForAll(750, "")
 
         If (conn.GetLastResponse().Contains("NO")) Then
+            conn.Dispose()
             Throw New ImapException(IMAPERROR.IMAP_ERROR_BADCREDENTIALS)
         End If
 
         If (conn.GetLastResponse().Contains("completed")) Then
             conn.Send("? Select INBOX")
         Else
+            conn.Dispose()
             Throw New ImapException(IMAPERROR.IMAP_ERROR_CANTCONNECT)
         End If
 
@@ -123,6 +125,7 @@ Public Class ImapMailbox
         conn.WaitFor("SELECT completed", False)
         Dim response As String = conn.GetLastResponse()
         If (response = "") Then
+            conn.Dispose()
             Throw New ImapException(IMAPERROR.IMAP_ERROR_BADMSG, "Login never completed.")
         End If
 
@@ -233,6 +236,7 @@ Public Class ImapMailbox
             conn.Send("? EXPUNGE")
             conn.WaitForAll(0, "messages" & vbCrLf)
         Catch ex As Exception
+            conn.Dispose()
             Throw New ImapException(IMAPERROR.IMAP_ERROR_PANIC, "An error occurred while marking messages for deletion. Details: " & vbCrLf & vbTab & ex.Message)
         End Try
         Try
@@ -258,16 +262,21 @@ Public Class ImapMailbox
             Throw New ImapException(IMAPERROR.IMAP_ERROR_MAILBOXREADONLY)
         End If
 
-        conn.Send("? STORE 1:" & mc & " +FLAGS (\Seen)")
-        conn.WaitForAll(0, "STORE")
+        Try
+            conn.Send("? STORE 1:" & mc & " +FLAGS (\Seen)")
+            conn.WaitForAll(0, "STORE")
 
-        Dim msg As NBXImapMessage
-        For Each msg In Messages
-            If msg.Read = False Then
-                conn.Send("? UID STORE " & msg.UniqueID & " -FLAGS (\Seen)")
-                conn.WaitForAll(0, "UID STORE")
-            End If
-        Next
+            Dim msg As NBXImapMessage
+            For Each msg In Messages
+                If msg.Read = False Then
+                    conn.Send("? UID STORE " & msg.UniqueID & " -FLAGS (\Seen)")
+                    conn.WaitForAll(0, "UID STORE")
+                End If
+            Next
+        Catch
+            conn.Dispose()
+            Throw
+        End Try
         Try
             conn.Send("? LOGOUT")
             conn.Dispose()
@@ -292,16 +301,21 @@ Public Class ImapMailbox
         End If
 
         Dim msg As NBXImapMessage
-        For Each msg In Messages
+        Try
+            For Each msg In Messages
 
-            If msg.Read = True Then
-                conn.Send("? UID STORE " & msg.UniqueID & " FLAGS (\Seen \Flagged)")
-            Else
-                conn.Send("? UID STORE " & msg.UniqueID & " FLAGS (\Flagged)")
-            End If
-            conn.WaitForAll(0, "UID STORE")
+                If msg.Read = True Then
+                    conn.Send("? UID STORE " & msg.UniqueID & " FLAGS (\Seen \Flagged)")
+                Else
+                    conn.Send("? UID STORE " & msg.UniqueID & " FLAGS (\Flagged)")
+                End If
+                conn.WaitForAll(0, "UID STORE")
 
-        Next
+            Next
+        Catch
+            conn.Dispose()
+            Throw
+        End Try
         Try
             conn.Send("? LOGOUT")
             conn.Dispose()
@@ -382,6 +396,7 @@ Public Class ImapMailbox
 
             conn.QuickSend("ready" & vbCrLf, "? LOGIN " & Me._ConnectionSettings.Username & " " & Me._ConnectionSettings.Password)
             If (conn.QuickSend("completed" & vbCrLf, "? Select INBOX") = False) Then
+                conn.Dispose()
                 Throw New ImapException(IMAPERROR.IMAP_ERROR_BADCREDENTIALS)
             End If
 
@@ -389,6 +404,7 @@ Public Class ImapMailbox
 
             Response = conn.GetLastResponse()
             If (Response = "") Then
+                conn.Dispose()
                 Throw New ImapException(IMAPERROR.IMAP_ERROR_BADMSG, "Login never completed.")
             End If
 
@@ -412,8 +428,9 @@ Public Class ImapMailbox
             Try
 
                 mpbmatches = Regex.Matches(Response, "boundary=""(.*?)""")
-                mpb = "--" & Regex.Escape(mpbmatches(mpbmatches.Count - 1).Groups(1).Value) & "(?!--)"
-                mps = Regex.Split(Response, mpb)
+                mpb = "--" & Regex.Escape(mpbmatches(mpbmatches.Count - 1).Groups(1).Value)
+                ' The last part ends at the closing delimiter; the FETCH trailer after it is no part.
+                mps = Regex.Split(Regex.Split(Response, mpb & "--")(0), mpb)
                 mp = 0
 
                 For mp = 1 To mps.GetUpperBound(0)
@@ -421,7 +438,7 @@ Public Class ImapMailbox
                     encMode = Regex.Match(mps(mp), "Content-Type:(.*?);").Groups(1).Value.Trim()
                     fn = Regex.Match(mps(mp), "name=""(.*?)""").Groups(1).Value.Trim()
                     enc = Regex.Match(mps(mp), "Content-Transfer-Encoding:(.*)").Groups(1).Value.Trim().ToLower()
-                    disp = Regex.Match(mps(mp), "Content-Disposition:(.*);?").Groups(1).Value.Trim().ToLower()
+                    disp = Regex.Match(mps(mp), "Content-Disposition:([^;\r\n]*)").Groups(1).Value.Trim().ToLower()
 
                     att_start_i = mps(mp).IndexOf(vbCrLf & vbCrLf) + 4
                     att_end_i = mps(mp).LastIndexOf(vbCrLf) - 1

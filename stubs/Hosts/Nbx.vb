@@ -102,18 +102,18 @@ Public Module Nbx
         Return result.ToString()
     End Function
 
-    ' The voicemail as a MIME message: the .wav as a base64 attachment, then a short inline text
-    ' part, so the attachment is never the message's last part.
+    ' The voicemail as a MIME message: a short inline text part, then the .wav as a base64
+    ' attachment, the message's last part.
     Private Function Mime(ByVal v As DataFolder.Voicemail, ByVal subject As String, ByVal received As String, ByVal wav() As Byte) As String
         Dim boundary As String = "nbx-voicemail-" & v.Uid
         Dim body As New StringBuilder
         body.Append("From: NBX Voicemail <voicemail@nbx>" & vbCrLf & "Subject: " & subject & vbCrLf & "Date: " & received & vbCrLf &
                     "MIME-Version: 1.0" & vbCrLf & "Content-Type: multipart/mixed; boundary=""" & boundary & """" & vbCrLf & vbCrLf)
+        body.Append("--" & boundary & vbCrLf & "Content-Type: text/plain; charset=us-ascii" & vbCrLf & "Content-Transfer-Encoding: 7bit" & vbCrLf &
+                    "Content-Disposition: inline" & vbCrLf & vbCrLf & subject & vbCrLf)
         body.Append("--" & boundary & vbCrLf & "Content-Type: audio/wav; name=""msg" & v.Uid & ".wav""" & vbCrLf &
                     "Content-Transfer-Encoding: base64" & vbCrLf & "Content-Disposition: attachment; filename=""msg" & v.Uid & ".wav""" & vbCrLf & vbCrLf)
-        body.Append(Convert.ToBase64String(wav, Base64FormattingOptions.InsertLineBreaks) & vbCrLf)
-        body.Append("--" & boundary & vbCrLf & "Content-Type: text/plain; charset=us-ascii" & vbCrLf & "Content-Transfer-Encoding: 7bit" & vbCrLf &
-                    "Content-Disposition: inline" & vbCrLf & vbCrLf & subject & vbCrLf & "--" & boundary & "--" & vbCrLf)
+        body.Append(Convert.ToBase64String(wav, Base64FormattingOptions.InsertLineBreaks) & vbCrLf & "--" & boundary & "--" & vbCrLf)
         Return body.ToString()
     End Function
 
