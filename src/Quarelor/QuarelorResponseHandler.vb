@@ -95,12 +95,14 @@ Public Class QuarelorResponseHandler
     NBX.WaitForAll(750, "")
 
     If NBX.GetLastResponse.Contains("NO") Then
+      NBX.Dispose()
       Return WUBV_RESPONSE.WUBV_RESPONSE_BAD_VM_CREDS
     End If
 
     If NBX.GetLastResponse.Contains("completed") Then
       NBX.Send("? LOGOUT")
     Else
+      NBX.Dispose()
       Return WUBV_RESPONSE.WUBV_RESPONSE_NBX_ERROR
     End If
 
