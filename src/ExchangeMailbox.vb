@@ -68,7 +68,6 @@ Public Class ExchangeMailbox
 
         Dim ewsClient As New EWS.ExchangeServiceBinding
         Dim ewsCreds As New NetworkCredential(_UserInfo.ADAccount, _UserInfo.ADPassword, _GlobalInfo.DomainName)
-        Dim aMsgContact As New List(Of ExchangeMessage)
 
         ewsClient.Credentials = ewsCreds
 
@@ -89,10 +88,8 @@ Public Class ExchangeMailbox
         fiReq.ItemShape = itemProps
 
         Dim fiRes As FindItemResponseType
-        Dim users As New RestrictionType()
 
         fiRes = ewsClient.FindItem(fiReq)
-        Dim msgs As ArrayOfResponseMessagesType = fiRes.ResponseMessages
 
         Dim respMsgs As ResponseMessageType() = fiRes.ResponseMessages.Items
         Dim aContacts As New List(Of ContactItemType)
@@ -123,7 +120,6 @@ Public Class ExchangeMailbox
                                         ' keeps its original addresses.
                                         Item.EmailAddresses = contactItem.EmailAddresses
                                         Dim i As Integer = 0
-                                        Dim curr_addy As String = ""
                                         For Each addy As EmailAddressDictionaryEntryType In contactItem.EmailAddresses
 
                                             ' The resolver returns addresses with an "smtp:" or
@@ -171,10 +167,8 @@ Public Class ExchangeMailbox
         folders(0).Id = DistinguishedFolderIdNameType.inbox
         fiReq.ParentFolderIds = folders
 
-        Dim items As MessageType
+        Dim message As MessageType
         Dim itemPp As PathToUnindexedFieldType
-        Dim rms As ArrayOfResponseMessagesType
-        Dim path As String
         Dim restrict As New RestrictionType()
 
         '*** Contains expression
@@ -209,8 +203,6 @@ Public Class ExchangeMailbox
         ' Make the findItem call to the service.
         Dim fiRes As FindItemResponseType = ewsClient.FindItem(fiReq)
 
-        rms = fiRes.ResponseMessages
-
         For Each respMsg As ResponseMessageType In fiRes.ResponseMessages.Items
 
             If respMsg.ResponseClass = ResponseClassType.Success Then
@@ -221,24 +213,21 @@ Public Class ExchangeMailbox
                     For Each item As ItemType In DirectCast(DirectCast(respMsg, FindItemResponseMessageType).RootFolder.Item, ArrayOfRealItemsType).Items
                         ' The search is limited to the voicemail subject, and each match is read
                         ' as a message.
-                        items = DirectCast(item, MessageType)
-
-                        Dim path2 As String = items.ItemId.Id
-                        path = items.From.Item.Name
+                        message = DirectCast(item, MessageType)
 
                         Dim aMsg As New ExchangeMessage()
 
                         ' Only items whose sender name ends in " - " plus digits are returned;
                         ' other matches are skipped.
-                        If RegEx.IsMatch(items.From.Item.Name, "^Quarelor Unified Message System - \d+$") Then
+                        If Regex.IsMatch(message.From.Item.Name, "^Quarelor Unified Message System - \d+$") Then
 
                             With aMsg
-                                .ID = items.ItemId.Id & "@" & items.ItemId.ChangeKey
+                                .ID = message.ItemId.Id & "@" & message.ItemId.ChangeKey
                                 ' Takes everything after the last space of the sender name, e.g.
                                 ' "Quarelor Unified Message System - 1234" gives "1234"; the regex
                                 ' above makes that tail digits only.
-                                .ImapId = items.From.Item.Name.Substring(items.From.Item.Name.LastIndexOf(" ") + 1, items.From.Item.Name.Length - items.From.Item.Name.LastIndexOf(" ") - 1)
-                                .Read = items.IsRead
+                                .ImapId = message.From.Item.Name.Substring(message.From.Item.Name.LastIndexOf(" ") + 1, message.From.Item.Name.Length - message.From.Item.Name.LastIndexOf(" ") - 1)
+                                .Read = message.IsRead
                             End With
 
                             aMsgLst.Add(aMsg)
@@ -274,13 +263,7 @@ Public Class ExchangeMailbox
         strm = cMsg.GetStream
         strm.Type = ADODB.StreamTypeEnum.adTypeBinary
 
-        Dim b(strm.Size - 1) As Byte
-
-        Dim t As Object
-
-        t = Strm.Read(strm.Size)
-
-        b = DirectCast(t, Byte())
+        Dim mimeBytes As Byte() = DirectCast(strm.Read(strm.Size), Byte())
 
         Dim ewsClient As New EWS.ExchangeServiceBinding
         Dim ewsCreds As New NetworkCredential(_UserInfo.ADAccount, _UserInfo.ADPassword, _GlobalInfo.DomainName)
@@ -307,9 +290,9 @@ Public Class ExchangeMailbox
         Dim mess As New MessageType()
 
         ' Create the MIME content.
-        Dim maryMimeContent As New MimeContentType()
-        maryMimeContent.Value = Convert.ToBase64String(b)
-        mess.MimeContent = maryMimeContent
+        Dim mimeContent As New MimeContentType()
+        mimeContent.Value = Convert.ToBase64String(mimeBytes)
+        mess.MimeContent = mimeContent
 
         mess.ToRecipients = New EmailAddressType(0) {}
         mess.ToRecipients(0) = New EmailAddressType()
@@ -380,7 +363,7 @@ Public Class ExchangeMailbox
         ElseIf Messages.GetLength(0) = 0 Then
 
         Else
-            Dim Msg As New ExchangeMessage
+            Dim Msg As ExchangeMessage
             Dim ewsClient As New ExchangeServiceBinding()
 
 
