@@ -212,7 +212,7 @@ Public Class QuarelorService
                 Dim ImapMessages() As ImapMailbox.NBXImapMessage = imbox.RetrieveMessages()
 
                 '/Generate a list of messages from NBX that we will mark as synced.
-                Dim LeftToAdd As New List(Of ImapMailbox.NBXImapMessage)
+                Dim SyncedMessages As New List(Of ImapMailbox.NBXImapMessage)
                 Dim tim As ImapMailbox.NBXImapMessage
                 For Each tim In ImapMessages
                     If tim.Synced = True Then
@@ -221,11 +221,11 @@ Public Class QuarelorService
 
                     '/ Skip already here messages or moved messages
                     If CommonFunctions.CheckExchMessagesForUID(ExchangeMessages, tim.UniqueID) = True Then
-                        LeftToAdd.Add(tim)
+                        SyncedMessages.Add(tim)
                         Continue For
                     End If
                     '/Ok; the message is not found in Exchange yet, so write to disk and add to Exchange.
-                    Dim CommunicationReportFilePath As String
+                    Dim messageBody As String
 
                     '/Create and send the email
                     Dim _wavFile As ImapMailbox.ImapAttachment = tim.GetWaveFile()
@@ -259,22 +259,22 @@ Public Class QuarelorService
                     '/Try to retrieve a lookup string for this number.
 
                     ' Pull the ContactList of the user
-                    Dim sourcefolder As String = ""
+                    Dim replyToAddress As String = ""
                     Dim contactList() As EWS.ContactItemType = exbox.GetUserContacts()
 
-                    Dim CallDataLookupString As String = CommonFunctions.GrabFormattedCallLookupData(contactList, tim.MsgFrom, sourcefolder)
+                    Dim CallDataLookupString As String = CommonFunctions.GrabFormattedCallLookupData(contactList, tim.MsgFrom, replyToAddress)
 
                     Dim formattedphonenumber As String = CommonFunctions.PrettyNumber(tim.MsgFrom)
 
                     ' With no contact match the body has no address table. Otherwise the lookup
                     ' text goes into a table under the message.
                     If CallDataLookupString = String.Empty Then
-                        CommunicationReportFilePath = "<font face='tahoma' size='2'>On " & tim.MsgDate.ToShortDateString & " at " & tim.MsgDate.ToShortTimeString & _
+                        messageBody = "<font face='tahoma' size='2'>On " & tim.MsgDate.ToShortDateString & " at " & tim.MsgDate.ToShortTimeString & _
                         ", you received a voicemail from " & formattedphonenumber & "; it is attached to this message.</b>" & _
                             "<br><br><br><br><br><br><br><hr><font color='#666666' size='1'>Quarelor on <a href=""http://" & _
                                 System.Net.Dns.GetHostName() & ":10409/"">" & System.Net.Dns.GetHostName & "</a> <br>&copy; 2007 Braronia Software. All rights reserved.</font>"
                     Else
-                        CommunicationReportFilePath = "<font face='tahoma' size='2'>On " & tim.MsgDate.ToShortDateString & " at " & tim.MsgDate.ToShortTimeString & _
+                        messageBody = "<font face='tahoma' size='2'>On " & tim.MsgDate.ToShortDateString & " at " & tim.MsgDate.ToShortTimeString & _
                         ", you received a voicemail from " & formattedphonenumber & "; it is attached to this message.</b></font><br><hr>" & _
                             "<table border=0 padding=0><tr><td colspan='2'><font color='#666666' size='1'>Address Information:</font></td></tr>" & _
                                 "<tr><td>&nbsp;&nbsp;&nbsp;&nbsp;</td><td><font type='tahoma' size='2'>" & _
@@ -283,16 +283,16 @@ Public Class QuarelorService
 
                     End If
 
-                    ' If this throws, the message is not added to LeftToAdd and is retried next
+                    ' If this throws, the message is not added to SyncedMessages and is retried next
                     ' pass. The check at the top of the loop then stops a second copy if Exchange
                     ' already has it.
-                    exbox.CreateExchangeMessage(_wavPath, tim.UniqueID, CommunicationReportFilePath, tim.Read, sourcefolder)
+                    exbox.CreateExchangeMessage(_wavPath, tim.UniqueID, messageBody, tim.Read, replyToAddress)
                     File.Delete(_wavPath)
-                    LeftToAdd.Add(tim)
+                    SyncedMessages.Add(tim)
                 Next
 
                 '/Mark all added messages as synced.
-                imbox.MarkAsSynced(LeftToAdd.ToArray)
+                imbox.MarkAsSynced(SyncedMessages.ToArray)
 
                 '/Handle updating read statuses.
                 Dim tem As ExchangeMailbox.ExchangeMessage
@@ -394,8 +394,8 @@ Public Class QuarelorService
                     End If
                 Next
                 '/Now, remove all offending entries.
-                For Each strin As String In lst
-                    su.LastReadChangeStates.Remove(strin)
+                For Each staleKey As String In lst
+                    su.LastReadChangeStates.Remove(staleKey)
                 Next
                 '/NOTE: Scope limited (using a local value for lst).
                 lst.Clear()
@@ -417,7 +417,7 @@ Public Class QuarelorService
                 exbox.DeleteExchangeMessages(DeletionList.ToArray)
 
                 '/Okay, now might need to delete synced messages in NBX if proper
-                Dim deletese As New List(Of ImapMailbox.NBXImapMessage)
+                Dim NbxDeletionList As New List(Of ImapMailbox.NBXImapMessage)
                 ' A synced NBX message with no Exchange copy was deleted in Exchange, so the
                 ' deletion is carried to NBX. Unsynced messages are never removed here.
                 For Each tim In ImapMessages
@@ -428,12 +428,12 @@ Public Class QuarelorService
 
                             '/This NBX message has been synced, but has no cooresponding Exchange message, and must be deleted.
 
-                            deletese.Add(tim)
+                            NbxDeletionList.Add(tim)
                         End If
                     End If
                 Next
 
-                imbox.DeleteMessages(deletese.ToArray)
+                imbox.DeleteMessages(NbxDeletionList.ToArray)
 
                 '/K, we are done with the sync; set the flags appropriately.
                 su.Status = Quarelor.SyncStatus.SyncStatus_SYNC_OK
@@ -510,10 +510,10 @@ Public Class QuarelorService
             ' every mail; the web UI finds the user by the token last mailed.
             RandomNumberGenerator.Create().GetBytes(tokenBytes)
 
-            Dim tempkey As String = String.Empty
+            Dim token As String = String.Empty
 
             For Each b As Byte In tokenBytes
-                tempkey &= b.ToString("x2")
+                token &= b.ToString("x2")
             Next
 
 
@@ -523,14 +523,14 @@ Public Class QuarelorService
 
             mail.IsBodyHtml = True
             mail.Body = "<font face='tahoma' size='2'>Quarelor cannot synchronize your voicemail at extension " & whom.VMExtension & _
-                " with your inbox. Please <a href=""http://" & System.Net.Dns.GetHostName() & ":10409/?goober=" & tempkey & """>login</a> and update your profile.</b>" & _
+                " with your inbox. Please <a href=""http://" & System.Net.Dns.GetHostName() & ":10409/?goober=" & token & """>login</a> and update your profile.</b>" & _
                 "<br><br><br><br><br><br><br><hr><font color='#666666' size='1'>Quarelor on <a href=""http://" & _
                 System.Net.Dns.GetHostName() & ":10409/"">" & System.Net.Dns.GetHostName & "</a> <br>&copy; 2007 Braronia Software. All rights reserved.</font>"
             mail.Subject = "Please update your Quarelor profile"
             smtpClient.Send(mail)
             ' Cleared only after Send succeeds.
             whom.Notify = False
-            whom._gooberToken = tempkey
+            whom._gooberToken = token
 
 
         Catch ex As Exception
