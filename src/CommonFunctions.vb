@@ -61,7 +61,7 @@ Module CommonFunctions
         Dim onePhysicalAddressTemp As EWS.PhysicalAddressDictionaryEntryType
         Dim onePhoneTemp As EWS.PhoneNumberDictionaryEntryType
         Dim listedPhoneTemp As EWS.PhoneNumberDictionaryEntryType
-        Dim oneContactTemp As New EWS.ContactItemType
+        Dim oneContactTemp As EWS.ContactItemType
         Dim totalcontacts As Integer
         Dim cellCount As Integer
         Dim formattedData As String
@@ -129,7 +129,7 @@ Module CommonFunctions
 
                             If Not IsNothing(oneContactTemp.PhysicalAddresses) Then
                                 ' Only the first physical address is shown.
-                                onePhysicalAddressTemp = CType(oneContactTemp.PhysicalAddresses.GetValue(0), EWS.PhysicalAddressDictionaryEntryType)
+                                onePhysicalAddressTemp = oneContactTemp.PhysicalAddresses(0)
                                 With onePhysicalAddressTemp
                                     If IsNothing(.City) Then .City = ""
                                     If IsNothing(.PostalCode) Then .PostalCode = ""

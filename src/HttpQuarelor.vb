@@ -147,7 +147,6 @@ Public Class HttpQuarelor
                                 'Goober employed.
                                 gooberUser = getGooberUser(parametersList("goober"))
                                 If gooberUser IsNot Nothing Then
-                                    Dim user As SyncUser = userList(gooberUser)
                                     Dim resumeCookie As Cookie
                                     resumeCookie = New System.Net.Cookie("User", gooberUser)
                                     response.Cookies.Add(resumeCookie)
@@ -252,7 +251,6 @@ Public Class HttpQuarelor
 
                                 Dim user As SyncUser = userList(gooberUser)
                                 Dim resumeCookie As Cookie
-                                resumeCookie = New System.Net.Cookie("UserSettings", "hohoho: no milk.")
                                 resumeCookie = New System.Net.Cookie("User", gooberUser)
                                 response.Cookies.Add(resumeCookie)
                                 If user.IsAdmin Then
@@ -319,8 +317,7 @@ Public Class HttpQuarelor
 
     Private Function ParseArguments(ByVal resultString As String)
 
-        Dim r As String = resultString
-        Dim arguments As String() = r.Split(New Char() {"&"c, "="c, "?"c})
+        Dim arguments As String() = resultString.Split(New Char() {"&"c, "="c, "?"c})
         Dim argDic As New Dictionary(Of String, String)
 
         Dim name As String
@@ -416,7 +413,6 @@ Public Class HttpQuarelor
                     newUser = userList(request.Cookies("User").Value)
                 Else
                     Dim resumeCookie As Cookie
-                    resumeCookie = New System.Net.Cookie("UserSettings", "hohoho: no milk.")
                     resumeCookie = New System.Net.Cookie("User", returnID)
                     response.Cookies.Add(resumeCookie)
                 End If
@@ -444,7 +440,6 @@ Public Class HttpQuarelor
         Dim returnString As String = ""
         If request.Cookies("User") IsNot Nothing AndAlso userList.ContainsKey(request.Cookies("User").Value) Then
 
-            Dim adminUser As SyncUser
             Dim updatedUsers As New Dictionary(Of String, SyncUser)
             Dim deletedUsers As New Dictionary(Of String, SyncUser)
 
@@ -453,8 +448,7 @@ Public Class HttpQuarelor
                 If user.Key <> request.Cookies("User").Value AndAlso Not (viewAll AndAlso isAdminUser(request)) Then
                     Continue For
                 End If
-                Dim newUser As New SyncUser
-                newUser = user.Value
+                Dim newUser As SyncUser = user.Value
 
 
                 If postArguments.ContainsKey(user.Key & "[adname]") Then
@@ -527,7 +521,6 @@ Public Class HttpQuarelor
             End If
 
 
-            adminUser = userList(request.Cookies("User").Value)
             Try
                 returnString = ShowManageUsers(userList, request.Cookies("User").Value, viewAll)
             Catch e As Exception
@@ -688,7 +681,6 @@ Public Class HttpQuarelor
             returnString += "</table></div></td></tr></table>"
 
             returnString += "<table align='center'><tr><td><input type='submit' id='submitid' name='postSubmit' value='Update Users' /></td></tr></table></form>"
-            returnString &= ""
 
         Else
             returnString &= "<form method='post'><table align='center'><tr valign='middle'><th colspan='3'>Manage Profile<hr /></th></tr>"

@@ -431,7 +431,6 @@ Public Class ImapMailbox
                 mpb = "--" & Regex.Escape(mpbmatches(mpbmatches.Count - 1).Groups(1).Value)
                 ' The last part ends at the closing delimiter; the FETCH trailer after it is no part.
                 mps = Regex.Split(Regex.Split(Response, mpb & "--")(0), mpb)
-                mp = 0
 
                 For mp = 1 To mps.GetUpperBound(0)
 

@@ -76,10 +76,6 @@ Public Class Telnet
     ''' </remarks>
     Public Sub New(ByVal server As String, Optional ByVal port As Integer = 23, Optional ByVal doDebug As Boolean = False)
 
-        Dim theResponse(256) As Byte 'used only for testing connection
-        Dim theResponseString As String = String.Empty
-        Dim theAddress As IPHostEntry = Nothing
-
         ' The class is invalid until we can prove otherwise
         valid = False
 
@@ -104,10 +100,9 @@ Public Class Telnet
         goDebug = doDebug
 
         ' if the server name is an empty string then don't bother connecting as it will take a long time to fail
-        Dim TrimmedServer As String = server
         ' Trim(" ") strips spaces only, so a name made only of tabs still attempts a connection. A
         ' server of Nothing throws here rather than leaving the class invalid.
-        If TrimmedServer.Trim(" ") = "" Then
+        If server.Trim(" ") = "" Then
             valid = False
             Exit Sub
         End If
@@ -434,7 +429,6 @@ Public Class Telnet
             ' and each read sets it again from whether the accumulated text contains MustHave.
             Dim CaptionRequired As Boolean = True
             If MustHave <> "" Then CaptionRequired = False
-            Dim TempTimeOut As Integer = tcpStream.ReadTimeout
             Do
                 Try
                     ' Read blocks for up to ReadTimeout (120 s, set in New) while nothing arrives.
@@ -504,7 +498,7 @@ Public Class Telnet
                 End If
                 tempChar = readch()
                 debugPrint(tempChar)
-                If Asc(tempChar) = 255 Then
+                If Asc(tempChar) = tlntIAC Then
                     ' IAC received - negotiate the option with the server.
                     Negotiate()
                 Else

@@ -117,7 +117,6 @@ Public Class GlobalDataType
 
     Dim bf As New BinaryFormatter
 
-    Dim sb As New System.Text.StringBuilder
     Dim bOK As Boolean = False
     Monitor.Enter(Me)
     Try
@@ -138,8 +137,6 @@ Public Class GlobalDataType
       Try
         Dim Key As [Byte]() = Convert.FromBase64String("zOOb33+vEwm8vaColmYeaSzbED5OfbjYVC1SjRhCOQI=")
         Dim IV As [Byte]() = Convert.FromBase64String("gLfpLhXhJEWuzih7oXr68Q==")
-        ' Create a new Rijndael object.
-        Dim RijndaelAlg As Rijndael = Rijndael.Create()
 
         ' write the settings object to it
 
